@@ -1,0 +1,4 @@
+Partial Class main
+    Inherits System.Windows.Forms.Form
+
+End Class
