@@ -114,7 +114,7 @@ Partial Public Class main
                                             Or FileAttribute.Directory _
                                             Or FileAttribute.Archive)
 
-        Dim mId As Integer
+        Dim mPos As Integer
         ' Declared outside the loop, so a language whose Langue(4) has no "." reuses the previous
         ' flag, or Nothing for the first.
         Dim mImg As Image
@@ -130,11 +130,11 @@ Partial Public Class main
 
                         ' Takes the two characters before the first "." in Langue(4) as the flag
                         ' name; "en.gif" loads flags\en.png.
-                        For mId = 1 To Len(Langue(4))
-                            If Mid(Langue(4), mId, 1) = "." Then
+                        For mPos = 1 To Len(Langue(4))
+                            If Mid(Langue(4), mPos, 1) = "." Then
                                 Dim mLang As String
-                                mLang = Mid(Langue(4), mId - 2, 2)
-                                mImg = New Bitmap(Application.StartupPath & "\lang\flags\" & mLang & ".png", True)
+                                mLang = Mid(Langue(4), mPos - 2, 2)
+                                mImg = New Bitmap(IO.Path.Combine(Application.StartupPath, "lang", "flags", mLang & ".png"), True)
                                 Exit For
                             End If
                         Next

@@ -1,5 +1,5 @@
 Partial Public Class main
-    Public TabDraw As UserControl
+    Public TabDraw As drawGain
     Public ProgressBars() As ProgressBar
     Private _redrawThread As Threading.Thread
     Private _redrawThreadActive As Boolean
