@@ -80,6 +80,9 @@ Public Class FlvDemuxer
                 If tagHeader(0) = 8 And dataSize > 2 Then
                     Dim data() As Byte = reader.ReadBytes(dataSize)
                     Dim payload(data.Length - 2) As Byte
+                    ' An AAC sequence header goes as its packet type and the two config bytes that
+                    ' the analyzer reads.
+                    If mOutFormat = "AAC" AndAlso data(1) = 0 Then ReDim payload(2)
                     Array.Copy(data, 1, payload, 0, payload.Length)
                     If mOutFormat = "MP3" Then
                         audioFormat.AnalyzeFrame(payload, payload.Length, dataStart + 1)
@@ -94,9 +97,9 @@ Public Class FlvDemuxer
             End While
             audioFormat.redimTabsAfterPass()
             mTotalAudioSamples = audioFormat.mTotalAudioSamples
+            reader.Close()
             Dim meta As flvMetaInfo = flvMetaDataReader.getFlvMetaInfo(input)
             If meta.HasMetadata AndAlso meta.Duration > 0 Then audioFormat.mDuration = meta.Duration
-            reader.Close()
             Return mTotalAudioSamples > 0
         Catch ex As Exception
             reader.Close()

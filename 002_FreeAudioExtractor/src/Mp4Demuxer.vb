@@ -97,7 +97,7 @@ Public Class Mp4Demuxer
                     End If
                 Case "meta"
                     ' A full box in MP4, a plain container in QuickTime.
-                    fs.Seek(body + 4, IO.SeekOrigin.Begin)
+                    fs.Seek(body + 8, IO.SeekOrigin.Begin)
                     readBoxes(reader, If(Text.Encoding.ASCII.GetString(reader.ReadBytes(4)) = "hdlr", body + 4, body), bodyEnd)
                 Case "hdlr"
                     fs.Seek(body + 8, IO.SeekOrigin.Begin)

@@ -150,6 +150,7 @@ Public Class MKVDemuxer
             Format = "AAC"
         End If
 
+        mOutFormat = Format
         '******************************************************************
         If audioFormat Is Nothing = False Then
             Dim sampleDuration, sampleCount, sampleSize, sampleDelta, subtitleSize As Long
@@ -348,6 +349,9 @@ jump:
                     audioFormat.AnalyzeFrame(gatheredFrame, subtitleSize, from)
 
                 ElseIf Format = "AAC" Then
+                    audioFormat.AnalyzeFrame(frame, subtitleSize, from)
+                ElseIf Format = "AC3" Then
+                    audioFormat.getFrameSize(frame)
                     audioFormat.AnalyzeFrame(frame, subtitleSize, from)
                 End If
             Next
