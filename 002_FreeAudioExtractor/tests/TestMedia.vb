@@ -1,4 +1,5 @@
 Imports Free_Audio_Extractor
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 ''' <summary>
 ''' Makes small media files with ffmpeg and adds them to the program as the user would.
 ''' </summary>
@@ -78,7 +79,8 @@ Public Module TestMedia
     Public Function Save(ByVal m As main, ByVal file As soundfiles, ByVal mode As Integer) As String
         Dim before As New List(Of String)(Directory.GetFiles(Folder))
         m.ListViewFile.Items(fileList.IndexOf(file)).Checked = True
-        file.convert(mode)
+        Dim items() As ToolStripItem = {m.SameFormatAsOriginalToolStripMenuItem, m.Mp3RecompressToolStripMenuItem, m.WavToolStripMenuItem, m.OggToolStripMenuItem, m.FlacToolStripMenuItem, m.WmaToolStripMenuItem}
+        items(mode).PerformClick()
         WaitFor(Function() Not file.mCONVERTING And Not m.mIsConverting And m.addFile.Enabled)
         For Each written As String In Directory.GetFiles(Folder)
             If Not before.Contains(written) Then Return written

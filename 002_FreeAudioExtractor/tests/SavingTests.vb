@@ -1,0 +1,102 @@
+Imports Free_Audio_Extractor
+Public Class SavingTests
+    Private Shared Function Selected(ByVal m As main, ByVal file As String, ByVal first As Integer, ByVal last As Integer) As soundfiles
+        Dim sound As soundfiles = Add(m, file)
+        sound.xStartSample = first
+        sound.xEndSample = last
+        Return sound
+    End Function
+
+    Private Shared Function Bytes(ByVal sound As soundfiles, ByVal first As Integer, ByVal last As Integer) As Long
+        Dim total As Long = 0
+        For i As Integer = first To last
+            total += sound.myDemuxer.audioFormat.mFrameLens(i)
+        Next
+        Return total
+    End Function
+
+    <Fact>
+    Public Sub A_stream_copy_of_an_MP3_selection_writes_the_selected_frames_and_the_ID3v1_tag()
+        Dim m As main = MainForm()
+        Dim sound As soundfiles = Selected(m, Sine("copy.mp3", "-c:a libmp3lame -b:a 128k"), 20, 60)
+        sound.m_title = "Song"
+        sound.m_track = "7"
+        sound.TagGetDone = True
+        Dim saved As String = Save(m, sound, 0)
+        Assert.Equal(Bytes(sound, 20, 60) + 128, New FileInfo(saved).Length)
+        Dim tag As New id3v1(saved)
+        Assert.True(tag.TagExists)
+        Assert.Equal("Song", tag(id3v1.FrameTypes.Title))
+        Assert.Equal("7", tag(id3v1.FrameTypes.Track))
+        Assert.False(m.ListViewFile.Items(0).Checked)
+        Assert.Equal(100, m.ProgressBars(0).Value)
+    End Sub
+
+    <Fact>
+    Public Sub A_WAV_selection_gets_a_44_byte_header()
+        Dim m As main = MainForm()
+        Dim sound As soundfiles = Selected(m, Sine("copy.wav", "-c:a pcm_s16le"), 50, 99)
+        Dim saved As String = Save(m, sound, 0)
+        Dim data() As Byte = File.ReadAllBytes(saved)
+        Dim length As Long = Bytes(sound, 50, 99)
+        Assert.Equal("RIFF", Text.Encoding.ASCII.GetString(data, 0, 4))
+        Assert.Equal(length + 36, BitConverter.ToInt32(data, 4))
+        Assert.Equal("data", Text.Encoding.ASCII.GetString(data, 36, 4))
+        Assert.Equal(length, BitConverter.ToInt32(data, 40))
+        Assert.Equal(44100, BitConverter.ToInt32(data, 24))
+        Assert.Equal(length + 44 + 128, data.Length)
+        Assert.Equal("1.000000", Probe(saved, "format=duration"))
+    End Sub
+
+    <Fact>
+    Public Sub A_raw_AAC_selection_gets_ADTS_headers()
+        Dim m As main = MainForm()
+        Dim sound As soundfiles = Selected(m, Sine("copy.aac", "-c:a aac"), 0, 85)
+        Dim saved As String = Save(m, sound, 0)
+        Assert.Equal("aac,44100,2", Probe(saved, "stream=codec_name,sample_rate,channels"))
+        Assert.Equal(Bytes(sound, 0, 85) + 86 * 7, New FileInfo(saved).Length)
+    End Sub
+
+    <Fact>
+    Public Sub A_save_as_Wav_encodes_the_selection()
+        Dim m As main = MainForm()
+        Dim sound As soundfiles = Selected(m, Sine("encode.mp3", "-c:a libmp3lame -b:a 128k"), 38, 115)
+        Dim saved As String = Save(m, sound, 2)
+        Assert.EndsWith(".wav", saved)
+        Assert.Equal("pcm_s16le", Probe(saved, "stream=codec_name"))
+        Assert.InRange(Val(Probe(saved, "format=duration")), 1.8, 2.3)
+    End Sub
+
+    <Fact>
+    Public Sub The_ID3v1_tag_is_read_back_and_replaced_in_place()
+        Dim mp3 As String = Sine("tag.mp3", "-c:a libmp3lame")
+        Dim size As Long = New FileInfo(mp3).Length
+        Dim tag As New id3v1(mp3)
+        Assert.False(tag.TagExists)
+        tag(id3v1.FrameTypes.Artist) = "First"
+        tag(id3v1.FrameTypes.Genre) = "17"
+        tag.Update()
+        tag = New id3v1(mp3)
+        Assert.Equal("First", tag(id3v1.FrameTypes.Artist))
+        Assert.Equal("17", tag(id3v1.FrameTypes.Genre))
+        tag(id3v1.FrameTypes.Artist) = "Second"
+        tag.Update()
+        tag = New id3v1(mp3)
+        Assert.Equal("Second", tag(id3v1.FrameTypes.Artist))
+        Assert.Equal(size + 128, New FileInfo(mp3).Length)
+    End Sub
+
+    <Fact>
+    Public Sub Cancel_stops_a_save_and_leaves_the_row_checked()
+        Dim m As main = MainForm()
+        Dim sound As soundfiles = Selected(m, Sine("long.wav", "-c:a pcm_s16le", 120), 10, 5000)
+        m.ListViewFile.Items(0).Checked = True
+        m.FlacToolStripMenuItem.PerformClick()
+        WaitFor(Function() sound.ConverterCurValue >= 50)
+        m.CancelBtn.PerformClick()
+        WaitFor(Function() m.addFile.Enabled)
+        Assert.True(m.addFile.Enabled)
+        Assert.True(m.ListViewFile.Items(0).Checked)
+        Assert.Empty(Directory.GetFiles(Folder, "long*.flac").Where(Function(f) Val(Probe(f, "format=duration")) > 90))
+    End Sub
+End Class
