@@ -213,7 +213,7 @@ Public Module functions
     End Function
 
     ''' <summary>
-    ''' Reads the language, the output format and folder, LAME's path and the encoder settings;
+    ''' Reads the language, the output format and folder and the encoder settings;
     ''' each missing key keeps its default.
     ''' </summary>
     Public Sub retrieveCONFIGURATION()
@@ -223,8 +223,6 @@ Public Module functions
         main.setUILang()
         mOutSelectedFormat = readParam("mOutSelectedFormat", mOutSelectedFormat)
         mOutputPath = readParam("mOutputPath", mOutputPath)
-        mlamePath = readParam("mlamePath", mlamePath)
-        mlameFound = mlamePath <> "" AndAlso IO.File.Exists(mlamePath)
         mFlacQuality = readParam("mFlacQuality", mFlacQuality)
         With mp3ParamsStructure
             .mMP3BITRATE = readParam("mMP3BITRATE", .mMP3BITRATE)
@@ -250,7 +248,6 @@ Public Module functions
     Public Sub saveCONFIGURATION()
         EcrireINI("PARAMETERS", "mOutSelectedFormat", mOutSelectedFormat.ToString)
         EcrireINI("PARAMETERS", "mOutputPath", mOutputPath)
-        EcrireINI("PARAMETERS", "mlamePath", mlamePath)
         EcrireINI("PARAMETERS", "mFlacQuality", mFlacQuality.ToString)
         With mp3ParamsStructure
             EcrireINI("PARAMETERS", "mMP3BITRATE", .mMP3BITRATE.ToString)
