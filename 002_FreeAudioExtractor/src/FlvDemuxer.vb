@@ -81,13 +81,16 @@ Public Class FlvDemuxer
                     Dim data() As Byte = reader.ReadBytes(dataSize)
                     Dim payload(data.Length - 2) As Byte
                     ' An AAC sequence header goes as its packet type and the two config bytes that
-                    ' the analyzer reads.
+                    ' the analyzer reads; a raw frame goes without its packet type, whose byte the
+                    ' length still counts, so that the analyzer reads the level from the frame.
+                    Dim skip As Integer = 1
                     If mOutFormat = "AAC" AndAlso data(1) = 0 Then ReDim payload(2)
-                    Array.Copy(data, 1, payload, 0, payload.Length)
+                    If mOutFormat = "AAC" AndAlso data(1) = 1 Then ReDim payload(data.Length - 3) : skip = 2
+                    Array.Copy(data, skip, payload, 0, payload.Length)
                     If mOutFormat = "MP3" Then
                         audioFormat.AnalyzeFrame(payload, payload.Length, dataStart + 1)
                     Else
-                        audioFormat.AnalyzeFrame(payload, payload.Length, dataStart + 2)
+                        audioFormat.AnalyzeFrame(payload, payload.Length + skip - 1, dataStart + 2)
                     End If
                     frames += 1
                     ValFramesScanned = frames

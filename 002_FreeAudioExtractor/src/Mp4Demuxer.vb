@@ -220,10 +220,8 @@ Public Class Mp4Demuxer
                     fs.Seek(offset, IO.SeekOrigin.Begin)
                     Dim frame() As Byte = reader.ReadBytes(mSizes(sample))
                     If mOutFormat = "AAC" Then
-                        Dim carried(frame.Length) As Byte
-                        carried(0) = 1
-                        Array.Copy(frame, 0, carried, 1, frame.Length)
-                        audioFormat.AnalyzeFrame(carried, carried.Length, offset)
+                        ' Counted with one byte more, as FLV's packet type.
+                        audioFormat.AnalyzeFrame(frame, frame.Length + 1, offset)
                     Else
                         audioFormat.AnalyzeFrame(frame, frame.Length, offset)
                     End If

@@ -140,7 +140,13 @@ Public Module functions
             Process.Start(info)
             Return 1
         Catch ex As Exception
-            Return 0
+            ' Mono's shell execute does not reach the desktop's handler: ask xdg-open directly.
+            Try
+                Process.Start("xdg-open", """" & url & """")
+                Return 1
+            Catch
+                Return 0
+            End Try
         End Try
     End Function
 

@@ -115,6 +115,7 @@ Public Class soundfiles
         baseStat = 0
         mCONVERTING = True
         myMain.disableDuringConversion(False)
+        ConverterMaxValue = 100
         ConverterCurValue = 0
         myMain.updateProgress()
         Dim myTag As id3v1
@@ -468,14 +469,14 @@ Public Class soundfiles
             IO.File.Delete(inFile)
         End If
     End Sub
-    Private Sub myWMVconvert_doneEx(ByVal value As Integer)
+    Private Sub myWMVconvert_doneEx(ByVal value As Integer) Handles myWMVconvert.doneEx
         If baseStat = 50 Then
             value /= 2
         End If
         ConverterCurValue = baseStat + value
         myMain.updateProgress()
     End Sub
-    Private Sub myConverter_done(ByVal value As Integer)
+    Private Sub myConverter_done(ByVal value As Integer) Handles myConverter.done
         ' value is an Integer, so the floating division is rounded back using banker's rounding.
         ' Example: 45 / 2 = 22.5 becomes 22.
         If baseStat = 50 Then

@@ -1,4 +1,3 @@
-Imports Free_Audio_Extractor
 Public Class AddingTests
     <Fact>
     Public Sub The_Adder_adds_a_row_a_progress_bar_and_the_file()

@@ -1,4 +1,3 @@
-Imports Free_Audio_Extractor
 Public Class ContainerTests
     Private Shared Function Scan(ByVal file As String) As soundfiles
         Dim sound As New soundfiles
@@ -32,6 +31,15 @@ Public Class ContainerTests
         Assert.Equal("44100", codec(1))
         Dim seconds As Double = Val(Run("ffprobe", "-v error -show_entries format=duration -of csv=p=0 " & saved))
         Assert.InRange(seconds, 1.7, 2.3)
+    End Sub
+
+    <Fact>
+    Public Sub The_level_of_AAC_in_FLV_and_MP4_is_read_from_each_frame()
+        Dim audio As String = "-f lavfi -i sine=frequency=440:duration=5,volume=0.1+0.9*abs(sin(2*t)):eval=frame -c:a aac -ac 2"
+        For Each file As String In {Make("level.flv", audio), Make("level.m4a", audio)}
+            Dim gains() As Integer = Scan(file).myDemuxer.audioFormat.mFrameGains
+            Assert.True(gains.Distinct().Count() > 20)
+        Next
     End Sub
 
     <Fact>

@@ -1,4 +1,3 @@
-Imports Free_Audio_Extractor
 Public Class PlaybackTests
     Private Shared Function Drawn(ByVal m As main) As soundfiles
         Dim sound As soundfiles = Add(m, Sine("play.mp3", "-c:a libmp3lame -b:a 128k", 4))

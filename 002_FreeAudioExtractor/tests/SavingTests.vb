@@ -1,4 +1,3 @@
-Imports Free_Audio_Extractor
 Public Class SavingTests
     Private Shared Function Selected(ByVal m As main, ByVal file As String, ByVal first As Integer, ByVal last As Integer) As soundfiles
         Dim sound As soundfiles = Add(m, file)
@@ -65,6 +64,8 @@ Public Class SavingTests
         Assert.EndsWith(".wav", saved)
         Assert.Equal("pcm_s16le", Probe(saved, "stream=codec_name"))
         Assert.InRange(Val(Probe(saved, "format=duration")), 1.8, 2.3)
+        ' The converter's progress fills the second half of the bar.
+        Assert.Equal(100, m.ProgressBars(fileList.IndexOf(sound)).Value)
     End Sub
 
     <Fact>

@@ -1,4 +1,3 @@
-Imports Free_Audio_Extractor
 Public Class SharedCodeTests
     <Fact>
     Public Sub The_bit_writer_builds_the_ADTS_header_and_the_reader_takes_the_config_apart()

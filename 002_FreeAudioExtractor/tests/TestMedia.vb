@@ -1,4 +1,3 @@
-Imports Free_Audio_Extractor
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 ''' <summary>
 ''' Makes small media files with ffmpeg and adds them to the program as the user would.
