@@ -97,9 +97,10 @@ Public Class Mpg2Demuxer
                     Dim headercode As Integer = BitConverter.ToInt32(bytes, 0)
                     If headercode = AUDIOCODEAC3 Or headercode = AUDIOCODEMPEG Then
                         HASAudio = True
-                        ' Byte 28 of the pack is the track id. Only &HFF and &H80 to &H8A register
-                        ' a track.
-                        Dim streamID As Integer = buffer(28 + i * 2048)
+                        ' Byte 28 of the pack is the track id of MPEG audio; AC3's follows the PES
+                        ' header, whose length is byte 22. Only &HFF and &H80 to &H8A register a
+                        ' track.
+                        Dim streamID As Integer = buffer(If(headercode = AUDIOCODEAC3, 23 + buffer(22 + i * 2048), 28) + i * 2048)
                         If streamID = &HFF Then
                             mpeg2Stream = True
                             addCode(headercode, streamID)
@@ -144,8 +145,9 @@ Public Class Mpg2Demuxer
         End If
         tempFile = tempFile + Guid.NewGuid.ToString
         Dim MPEGHEADERSIZE As Long = 0
-        ' Bytes skipped at the start of each matching pack: AC3 skips 36 and copies 2012, MPEG
-        ' audio skips 29 and copies 2019. Any other format gets no extension and skips 0.
+        ' Bytes skipped at the start of each matching pack: AC3's are set again for each pack from
+        ' its header, MPEG audio skips 29 and copies 2019. Any other format gets no extension and
+        ' skips 0.
         If Langs(selection).AudioFormat = AUDIOCODEAC3 Then
             tempFile = tempFile + ".ac3"
             MPEGHEADERSIZE = 36
@@ -198,7 +200,9 @@ Public Class Mpg2Demuxer
                     End If
                     Dim headercode As Integer = BitConverter.ToInt32(bytes, 0)
                     If headercode = Langs(selection).AudioFormat Then
-                        Dim streamID As Integer = buffer(28 + i * 2048)
+                        Dim streamID As Integer = buffer(If(headercode = AUDIOCODEAC3, 23 + buffer(22 + i * 2048), 28) + i * 2048)
+                        ' AC3 starts after the track id, its frame count and its 2-byte offset.
+                        If headercode = AUDIOCODEAC3 Then MPEGHEADERSIZE = 27 + buffer(22 + i * 2048)
                         ' Packs with stream id 30 are copied as well. After the first one, every
                         ' later pack skips 32 bytes.
                         If streamID = Langs(selection).TrackNumber Or streamID = 30 Then

@@ -25,7 +25,7 @@ Public Class Parameters
 
     Public Sub New()
         Me.Text = "Parameters"
-        Me.ClientSize = New Size(420, 460)
+        Me.ClientSize = New Size(500, 460)
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.StartPosition = FormStartPosition.CenterParent
         Me.MaximizeBox = False
