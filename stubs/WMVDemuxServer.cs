@@ -14,7 +14,6 @@ namespace WMVDemuxServer
     {
         private readonly Dictionary<int, _IDemuxerEvents> sinks = new Dictionary<int, _IDemuxerEvents>();
         private int nextCookie = 1;
-        private bool isVideo;
         private readonly List<double> times = new List<double>();
         private readonly List<double> durations = new List<double>();
         private readonly List<int> gains = new List<int>();
@@ -26,9 +25,12 @@ namespace WMVDemuxServer
         public string format { get; private set; }
         public int sampleCount { get { return times.Count; } }
 
+        /// <summary>
+        /// ffprobe and ffmpeg take the first audio stream whether the file holds video or not, so
+        /// the flag changes nothing here.
+        /// </summary>
         public void setIsVideo(int value)
         {
-            isVideo = value != 0;
         }
 
         /// <summary>

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Reads the audio tags of an FLV file: MP3 goes to the mp3 analyzer, AAC (its sequence header
-''' and raw frames, the AACPacketType byte first) to AacAnalyzer. An AAC frame is recorded at the
-''' offset where its raw data starts, with a length one more than its size.
+''' with the AACPacketType byte first, and raw frames) to AacAnalyzer. An AAC frame is recorded at
+''' the offset where its raw data starts, with a length one more than its size.
 ''' </summary>
 Public Class FlvDemuxer
     Public HASVideo As Boolean

@@ -114,7 +114,7 @@ Public Class drawGain
     ''' <summary>
     ''' The frame under pixel x, between 0 and the last frame.
     ''' </summary>
-    Public Function xToFrame(ByVal x As Integer) As Long
+    Private Function xToFrame(ByVal x As Integer) As Long
         Dim count As Integer = frameCount(mDemux)
         Return Math.Max(0, Math.Min(count - 1, CLng(Math.Floor(x * count / Math.Max(Me.Width, 1)))))
     End Function

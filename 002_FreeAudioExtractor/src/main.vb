@@ -290,19 +290,26 @@ Partial Public Class main
         StopPlayAll()
         SaveBtn.Tag = mode.ToString
         mCancelAsked = False
-        For Each item As ListViewItem In ListViewFile.Items
-            If item.Checked Then
-                onlyOneConversion = False
-                mCurrentIdxConverting = item.Index
-                fileList(mCurrentIdxConverting).convert(mode)
-                Exit Sub
-            End If
-        Next
-        If ListViewFile.SelectedItems.Count = 0 Then Exit Sub
+        onlyOneConversion = False
+        If convertFirstChecked(mode) OrElse ListViewFile.SelectedItems.Count = 0 Then Exit Sub
         onlyOneConversion = True
         mCurrentIdxConverting = ListViewFile.SelectedItems(0).Index
         fileList(mCurrentIdxConverting).convert(mode)
     End Sub
+
+    ''' <summary>
+    ''' Starts saving the first checked row; False when no row is checked.
+    ''' </summary>
+    Private Function convertFirstChecked(ByVal mode As Integer) As Boolean
+        For Each item As ListViewItem In ListViewFile.Items
+            If item.Checked Then
+                mCurrentIdxConverting = item.Index
+                fileList(mCurrentIdxConverting).convert(mode)
+                Return True
+            End If
+        Next
+        Return False
+    End Function
 
     Private Sub Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveBtn.ButtonClick, SaveToolStripMenuItem.Click, RenameToolStripMenuItem.Click
         startConversion(mOutSelectedFormat)
@@ -314,13 +321,7 @@ Partial Public Class main
 
     Private Sub TmrNextConversion_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TmrNextConversion.Tick
         TmrNextConversion.Enabled = False
-        For Each item As ListViewItem In ListViewFile.Items
-            If item.Checked Then
-                mCurrentIdxConverting = item.Index
-                fileList(mCurrentIdxConverting).convert(CInt(SaveBtn.Tag))
-                Exit Sub
-            End If
-        Next
+        convertFirstChecked(CInt(SaveBtn.Tag))
     End Sub
 
     Private Sub CancelBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelBtn.Click
