@@ -96,7 +96,7 @@ namespace WMVDemuxServer
                 isWMV(input, out recognised);
             }
             double from = times[startSample], to = times[endSample] + durations[endSample];
-            string args = "-v error -y -ss " + from.ToString(System.Globalization.CultureInfo.InvariantCulture) + " -i " + FFmpeg.Quote(input)
+            string args = "-v error -y -i " + FFmpeg.Quote(input) + " -ss " + from.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 + " -t " + (to - from).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 + " -map 0:a:0 -c copy -f asf -progress pipe:1 " + FFmpeg.Quote(output);
             FFmpeg.Run("ffmpeg", args, line =>

@@ -17,9 +17,10 @@ namespace avLib
         private string tags = "";
         private volatile bool cancelled;
 
+        /// <summary>ffmpeg has its own encoders, so there is nothing to load; a cancel given
+        /// between the converter's creation and init still holds.</summary>
         public void init(string lamePath, ref long out1, ref long out2)
         {
-            cancelled = false;
         }
 
         public void setMp3Parameters(int bitrate, int channel, bool crc, bool copyright, bool original, bool privateBit,
@@ -89,7 +90,7 @@ namespace avLib
         private void Convert(string input, string output, string arguments)
         {
             double seconds = FFmpeg.Duration(input);
-            string args = "-v error -y -i " + FFmpeg.Quote(input) + " -vn -map 0:a:0 " + arguments + tags
+            string args = "-v error -y -i " + FFmpeg.Quote(input) + " -vn -map 0:a:0 -map_metadata -1 " + arguments + tags
                         + " -progress pipe:1 " + FFmpeg.Quote(output);
             FFmpeg.Run("ffmpeg", args, line =>
             {

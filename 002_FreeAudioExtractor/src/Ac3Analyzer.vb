@@ -215,7 +215,7 @@ Public Class Ac3Analyzer
 
             If (mCurrentSample > 0) Then
 
-                mBitRate = mBitrateSum / mCurrentSample
+                mBitRate = mBitrateSum / (mCurrentSample + 1)
 
             End If
 

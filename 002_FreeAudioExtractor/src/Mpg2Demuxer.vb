@@ -236,6 +236,7 @@ Public Class Mpg2Demuxer
         Dim choice As Integer = 0
         'makes sure more than one audio track exists'
         If Langs.GetLength(0) - 1 > 1 Then
+            selectTracks.ComboBox1.Items.Clear()
             For f As Integer = 0 To Langs.GetLength(0) - 1
                 If Langs(f).AudioFormat = AUDIOCODEAC3 Then
                     ' Every Langs entry is AC3 or MPEG audio, so each one adds an item and the

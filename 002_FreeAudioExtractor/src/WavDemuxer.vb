@@ -44,8 +44,10 @@ Public Class WavDemuxer
                 tempstr = BitConverter.ToInt32(bytes, 0)
                 If tempstr = &H57415645 Then
                     HASAudio = True
-                    inFile.Seek(4, IO.SeekOrigin.Begin)
-                    Dim headerLen As Integer = reader.ReadByte
+                    ' analyzeHeader counts its offsets from byte 5 and reads up to the end of
+                    ' the 44-byte canonical header.
+                    inFile.Seek(5, IO.SeekOrigin.Begin)
+                    Dim headerLen As Integer = 39
                     Dim headerO(headerLen) As Byte
                     headerO = reader.ReadBytes(headerLen)
                     audioFormat = New wav

@@ -103,13 +103,14 @@ Public Module functions
     End Function
 
     ''' <summary>
-    ''' The output folder of the settings, or the source's own folder, with its trailing
-    ''' separator.
+    ''' The output folder of the settings, or the source's own folder (the documents folder for a
+    ''' track extracted into the temporary folder), with its trailing separator.
     ''' </summary>
     Public Function GetCorrectOutputPath(ByVal sourceFile As String) As String
         Dim outPath As String = mOutputPath
         If outPath = "" OrElse Not IO.Directory.Exists(outPath) Then
             outPath = IO.Path.GetDirectoryName(IO.Path.GetFullPath(sourceFile))
+            If sourceFile.StartsWith(getTempPathGeek()) Then outPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
         End If
         If Not outPath.EndsWith(IO.Path.DirectorySeparatorChar) Then outPath = outPath & IO.Path.DirectorySeparatorChar
         Return outPath

@@ -265,7 +265,7 @@ Partial Public Class main
     ''' <summary>
     ''' Looks for LAME again, so that one installed since the start enables Mp3.
     ''' </summary>
-    Private Sub ToolStripComboFormat_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboFormat.Click
+    Private Sub ToolStripComboFormat_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboFormat.Click, ToolStripComboFormat.DropDown
         If Not mlameFound Then OurLame.searchLame()
     End Sub
 

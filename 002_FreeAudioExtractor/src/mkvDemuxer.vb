@@ -92,6 +92,7 @@ Public Class MKVDemuxer
         myMKV.getTrackCount(trackCount)
         ' Entries are added in track index order, so the chosen list index is the track index.
         If trackCount > 1 Then
+            selectTracks.ComboBox1.Items.Clear()
             For z As Integer = 0 To trackCount - 1
                 myMKV.setSelectedTrack(z)
                 myMKV.getInfoTrack(Chan, samplingRate, tn, audioCodec, audioLanguage)

@@ -230,12 +230,12 @@ Public Class mp3
                     End If
                 End If
                 ReDim xbData2(0)
-                ' The first frame keeps its table bitrate. Later frames replace mBitRate with
-                ' mBitrateSum divided by mCurrentSample, which counts only the frames recorded
-                ' before this one. That value drives both durations below.
+                ' The first frame keeps its table bitrate. Later frames replace mBitRate with the
+                ' average over every frame so far, this one included. That value drives both
+                ' durations below.
                 mBitrateSum += mBitRate
                 If mCurrentSample > 0 Then
-                    mBitRate = mBitrateSum / mCurrentSample
+                    mBitRate = mBitrateSum / (mCurrentSample + 1)
                 End If
 
                 mTotalStreamSize += nLength

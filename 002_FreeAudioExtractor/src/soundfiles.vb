@@ -1039,8 +1039,8 @@ StartRe:
         End If
         mOut = dest
         mOut.Width = myDemuxer.audioFormat.mFrameGains.GetLength(0) - 1
-        ' The scroll range is the drawing width minus the panel width plus 100.
-        main.scrolldraw.Maximum = mWidth - myMain.Panel1.Width + 100
+        ' The scroll range is the drawing width minus the panel width plus 100, and never below 0.
+        main.scrolldraw.Maximum = Math.Max(0, mWidth - myMain.Panel1.Width + 100)
         main.TabDraw.Width = mWidth
         _workerThread = New Thread(AddressOf DoDraw)
         _workerThread.Name = "Draw flow thread"
@@ -1058,7 +1058,7 @@ StartRe:
         mOut = dest
         mOut.Width = myDemuxer.audioFormat.mFrameGains.GetLength(0) - 1
 
-        main.scrolldraw.Maximum = mWidth - myMain.Panel1.Width + 100
+        main.scrolldraw.Maximum = Math.Max(0, mWidth - myMain.Panel1.Width + 100)
         main.TabDraw.Width = mWidth
         _workerThread = New Thread(AddressOf DoDraw)
         _workerThread.Name = "Draw flow thread"

@@ -30,4 +30,54 @@ Public Class AddingTests
         Assert.True(canAddFile.Invoke(m, New Object() {"song.ac3"}))
         Assert.False(canAddFile.Invoke(m, New Object() {"notes.txt"}))
     End Sub
+
+    <Fact>
+    Public Sub A_WAV_whose_RIFF_size_has_a_low_byte_under_30_is_added_with_its_length()
+        Dim m As main = MainForm()
+        ' 264631 stereo samples and a 44-byte header: the RIFF size, 36 + 4 * 264631, ends in 0.
+        Dim wav As String = Make("low.wav", "-f lavfi -i sine=duration=7 -af atrim=end_sample=264631 -ac 2 -c:a pcm_s16le -fflags +bitexact")
+        Assert.Equal(0, File.ReadAllBytes(wav)(4))
+        ' Checked first, so that a refused file fails here and shows no message box.
+        Assert.Equal(1, New soundfiles().scanInfo(wav))
+        Add(m, wav)
+        Assert.Equal("00:06", m.ListViewFile.Items(0).SubItems(2).Text)
+    End Sub
+
+    <Fact>
+    Public Sub Constant_rate_MP3_and_AC3_read_their_bitrate_and_each_frames_end_time()
+        For Each expected In {Tuple.Create(Sine("rate.mp3", "-c:a libmp3lame -b:a 128k", 3), 128L, 1152 / 44.1),
+                          Tuple.Create(Sine("rate.ac3", "-c:a ac3 -b:a 192k -ar 48000", 3), 192L, 32.0)}
+            Dim sound As New soundfiles
+            Assert.Equal(1, sound.scanInfo(expected.Item1))
+            Assert.Equal(expected.Item2, sound.BitRate)
+            Dim durations() As Long = sound.myDemuxer.audioFormat.mFrameDuration
+            For i As Integer = 0 To sound.myDemuxer.audioFormat.mTotalAudioSamples - 1
+                Assert.InRange(durations(i), (i + 1) * expected.Item3 - 1, (i + 1) * expected.Item3 + 1)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Each_file_of_one_Add_lists_only_its_own_tracks()
+        Dim m As main = MainForm()
+        Dim two As String = "-f lavfi -i sine=frequency=440:duration=3 -f lavfi -i sine=frequency=880:duration=3 -map 0 -map 1 -ac 2"
+        Dim mkv As String = Make("two.mkv", two & " -c:a libmp3lame")
+        Dim vob As String = Make("two.vob", two & " -c:a ac3 -f dvd")
+        ' Answers each Select Track dialog (shown by the Adder's thread) with its first track.
+        Dim lists As New List(Of String)
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each dialog As selectTracks In Application.OpenForms.OfType(Of selectTracks)().Where(Function(f) f.Visible).ToArray()
+                                        dialog.Invoke(Sub()
+                                                          lists.Add(String.Join("|", dialog.ComboBox1.Items.Cast(Of Object)()))
+                                                          dialog.Button1.PerformClick()
+                                                      End Sub)
+                                    Next
+                                End Sub
+        answer.Start()
+        Add(m, mkv, vob, mkv)
+        answer.Stop()
+        Assert.Equal(New String() {"und|und", "AC3 - Track 0|AC3 - Track 1", "und|und"}, lists)
+        Assert.Equal(3, m.ListViewFile.Items.Count)
+    End Sub
 End Class

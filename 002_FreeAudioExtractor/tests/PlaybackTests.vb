@@ -59,4 +59,20 @@ Public Class PlaybackTests
         Assert.Equal(sound.myDemuxer.audioFormat.mFrameDuration.Length - 3, sound.xEndSample)
         sound.sTopGoStart()
     End Sub
+
+    <Fact>
+    Public Sub Every_zoom_on_a_file_shorter_than_the_panel_keeps_the_drawing_at_the_left()
+        Dim m As main = MainForm()
+        Drawn(m)
+        m.ListViewFile.Items(0).Selected = True
+        WaitFor(Function() m.ToolStripDraw.Enabled)
+        For Each zoom As ToolStripItem In {m.ToolStripButton3, m.ToolStripButton5, m.ToolStripButton10, m.ToolStripButton7}
+            For twice As Integer = 1 To 2
+                zoom.PerformClick()
+                WaitFor(Function() m.ToolStripDraw.Enabled)
+                Assert.True(m.scrolldraw.Minimum = 0 And m.scrolldraw.Maximum >= 0)
+                Assert.Equal(0, m.TabDraw.Left)
+            Next
+        Next
+    End Sub
 End Class

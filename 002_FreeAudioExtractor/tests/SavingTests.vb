@@ -92,6 +92,8 @@ Public Class SavingTests
         Dim m As main = MainForm()
         Dim sound As soundfiles = Selected(m, Sine("long.wav", "-c:a pcm_s16le", 120), 10, 5000)
         m.ListViewFile.Items(0).Checked = True
+        ' The slowest FLAC level: the encode lasts long enough for Cancel to land while it runs.
+        mFlacQuality = 12
         m.FlacToolStripMenuItem.PerformClick()
         WaitFor(Function() sound.ConverterCurValue >= 50)
         m.CancelBtn.PerformClick()
@@ -99,5 +101,31 @@ Public Class SavingTests
         Assert.True(m.addFile.Enabled)
         Assert.True(m.ListViewFile.Items(0).Checked)
         Assert.Empty(Directory.GetFiles(Folder, "long*.flac").Where(Function(f) Val(Probe(f, "format=duration")) > 90))
+    End Sub
+
+    <Fact>
+    Public Sub A_Wma_save_carries_the_set_tags_and_none_of_the_sources()
+        Dim m As main = MainForm()
+        Dim sound As soundfiles = Add(m, Sine("tagged.mp3", "-c:a libmp3lame -metadata title=Old -metadata comment=Old"))
+        sound.m_title = "New"
+        sound.m_artist = "Artist"
+        sound.m_comment = ""
+        sound.m_track = "2"
+        sound.m_genre = "17"
+        sound.TagGetDone = True
+        Dim saved As String = Save(m, sound, 5)
+        Dim tags As String = Run("ffprobe", "-v error -show_entries format_tags -of compact=p=0 " & saved)
+        Assert.Equal("tag:artist=Artist|tag:genre=Rock|tag:title=New|tag:track=2", String.Join("|", tags.Split("|"c).Where(Function(t) Not t.StartsWith("tag:encoder=")).OrderBy(Function(t) t)))
+    End Sub
+
+    <Fact>
+    Public Sub A_save_from_a_track_extracted_into_the_temporary_folder_goes_to_the_documents_folder()
+        Dim m As main = MainForm()
+        Dim sound As soundfiles = Add(m, Make("one.vob", "-f lavfi -i sine=duration=3 -ac 2 -c:a ac3 -f dvd"))
+        Assert.StartsWith(getTempPathGeek(), sound.FileName)
+        Save(m, sound, 0)
+        Dim saved As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Path.GetFileNameWithoutExtension(sound.FileName) & ".ac3")
+        Assert.True(File.Exists(saved))
+        File.Delete(saved)
     End Sub
 End Class

@@ -42,6 +42,8 @@ Public Module TestMedia
         Dim m As main = Free_Audio_Extractor.My.MyProject.Forms.main
         myMain = m
         If m.TabDraw Is Nothing Then
+            ' The list's window is made, as the shown program's is, so that it keeps a selection.
+            Dim window As IntPtr = m.ListViewFile.Handle
             m.TabDraw = New drawGain()
             m.Panel1.Controls.Add(m.TabDraw)
             ReDim m.ProgressBars(0)
