@@ -29,7 +29,14 @@ namespace Stubs
                 {
                     all.AppendLine(line);
                     if (onLine != null) onLine(line);
-                    if (cancelled != null && cancelled() && !p.HasExited) p.Kill();
+                    if (cancelled != null && cancelled() && !p.HasExited)
+                    {
+                        // ffmpeg may end between the check and the kill: Kill then throws, and
+                        // ffmpeg is stopped all the same.
+                        try { p.Kill(); }
+                        catch (InvalidOperationException) { }
+                        catch (System.ComponentModel.Win32Exception) { }
+                    }
                 }
                 p.WaitForExit();
                 return all.ToString();
