@@ -29,7 +29,7 @@ namespace avLib
             codec = "-c:a libmp3lame" + (vbr ? " -q:a " + vbrquality : " -b:a " + bitrate + "k")
                   + " -compression_level " + quality + (channel == 3 ? " -ac 1" : " -ac 2")
                   + (channel == 1 ? " -joint_stereo 1" : " -joint_stereo 0") + Rate(frequency)
-                  + (vbrheader ? "" : " -write_xing 0");
+                  + (vbrheader ? "" : " -write_xing 0") + " -id3v2_version 0";
         }
 
         public void setFLACQuality(int quality)

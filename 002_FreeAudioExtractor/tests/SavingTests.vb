@@ -104,7 +104,7 @@ Public Class SavingTests
     End Sub
 
     <Fact>
-    Public Sub A_Wma_save_carries_the_set_tags_and_none_of_the_sources()
+    Public Sub A_Wma_or_Mp3_save_carries_the_set_tags_and_none_of_the_sources()
         Dim m As main = MainForm()
         Dim sound As soundfiles = Add(m, Sine("tagged.mp3", "-c:a libmp3lame -metadata title=Old -metadata comment=Old"))
         sound.m_title = "New"
@@ -113,9 +113,14 @@ Public Class SavingTests
         sound.m_track = "2"
         sound.m_genre = "17"
         sound.TagGetDone = True
-        Dim saved As String = Save(m, sound, 5)
-        Dim tags As String = Run("ffprobe", "-v error -show_entries format_tags -of compact=p=0 " & saved)
-        Assert.Equal("tag:artist=Artist|tag:genre=Rock|tag:title=New|tag:track=2", String.Join("|", tags.Split("|"c).Where(Function(t) Not t.StartsWith("tag:encoder=")).OrderBy(Function(t) t)))
+        ' LAME counts as found, as with a lame_enc.dll in the program's folder.
+        mlameFound = True
+        m.UpdateMp3Enable()
+        For Each mode As Integer In {5, 1}
+            Dim saved As String = Save(m, sound, mode)
+            Dim tags As String = Run("ffprobe", "-v error -show_entries format_tags -of compact=p=0 " & saved)
+            Assert.Equal("tag:artist=Artist|tag:genre=Rock|tag:title=New|tag:track=2", String.Join("|", tags.Split("|"c).Where(Function(t) Not t.StartsWith("tag:encoder=")).OrderBy(Function(t) t)))
+        Next
     End Sub
 
     <Fact>
