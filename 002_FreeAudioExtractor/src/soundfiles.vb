@@ -579,9 +579,6 @@ Public Class soundfiles
             If myDemux.Equals(myDemuxer) Then
                 If MOVINGPLAYCURSOR Then Exit Try
                 MOVINGPLAYCURSOR = True
-                If Mid(myDemuxer.mOutFormat, 1, 3) <> "WMA" Then
-                    mASKSTOPReload = True
-                End If
                 If percent < xStartSample Then percent = xStartSample
                 If xEndSample > 0 AndAlso percent > xEndSample Then percent = xStartSample
                 If Mid(myDemuxer.mOutFormat, 1, 3) = "WMA" Then
@@ -593,13 +590,15 @@ Public Class soundfiles
                     Exit Try
                 End If
 
-                stopPlay()
                 _mStartPlayTime = 0
                 _mEndPlayTime = 0
                 alreadyPlayed = 0
                 mCurrentPosPlayer = 0
                 mStartSample = percent
                 _calcTimeDeb = myDemuxer.audioFormat.mFrameDuration(percent) / 1000
+                If Mid(myDemuxer.mOutFormat, 1, 3) <> "WMA" Then
+                    mASKSTOPReload = True
+                End If
                 ' If a play thread is still alive, no new one is started. Its loop sees
                 ' mASKSTOPReload and restarts through StartRe from _calcTimeDeb.
                 If _playThread Is Nothing Then
