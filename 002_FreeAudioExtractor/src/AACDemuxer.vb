@@ -31,7 +31,7 @@ Public Class AACDemuxer
     ''' </summary>
     Public Function isAACFormat(ByVal input As String) As Boolean
         Dim fs As FileStream = Nothing
-        fs = New FileStream(input, FileMode.Open)
+        fs = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim reader As New BinaryReader(fs)
 
         Dim header(7) As Byte
@@ -61,7 +61,7 @@ Public Class AACDemuxer
     ''' </summary>
     Private Sub getAudioStreamSamples(ByVal input As String)
         Dim fs As FileStream = Nothing
-        fs = New FileStream(input, FileMode.Open)
+        fs = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim reader As New BinaryReader(fs)
 
         Dim header(7) As Byte
@@ -94,7 +94,7 @@ Public Class AACDemuxer
         audioFormat.setTotalFrames(mTotalAudioSamples)
 
         Dim fs As FileStream = Nothing
-        fs = New FileStream(input, FileMode.Open)
+        fs = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim reader As New BinaryReader(fs)
 
         Dim header(7) As Byte

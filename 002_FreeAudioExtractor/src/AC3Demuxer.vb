@@ -30,13 +30,13 @@ Public Class AC3Demuxer
 
     Public Function isAC3Format(ByVal input As String) As Boolean
         Dim fs As FileStream = Nothing
-        fs = New FileStream(input, FileMode.Open)
+        fs = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim reader As New BinaryReader(fs)
 
         Dim header(49) As Byte
         Try
             header = reader.ReadBytes(50)
-            If header(0) <> &HB And header(1) <> &H77 Then
+            If header(0) <> &HB Or header(1) <> &H77 Then
                 Dim posmin As Long = 0
                 fs.Seek(-posmin - 50, SeekOrigin.Current)
 
@@ -91,7 +91,7 @@ Public Class AC3Demuxer
         Dim checking As Boolean = True
 
         Dim fs As FileStream = Nothing
-        fs = New FileStream(input, FileMode.Open)
+        fs = New FileStream(input, FileMode.Open, FileAccess.Read)
         Dim reader As New BinaryReader(fs)
 
         Dim header(4) As Byte
@@ -104,8 +104,8 @@ Public Class AC3Demuxer
             Do While (fs.Position < fs.Length And checking)
                 header = reader.ReadBytes(5)
 
-                If header(0) <> &HB And header(1) <> &H77 Then
-                    fs.Seek(-pos - 5, SeekOrigin.Current)
+                If header(0) <> &HB Or header(1) <> &H77 Then
+                    fs.Seek(-5, SeekOrigin.Current)
                     For I As Integer = 1 To 2048
                         pos = I
                         fs.Seek(pos, SeekOrigin.Current)

@@ -15,7 +15,7 @@ Public Class AacAnalyzer
     ''' Indexed by the 4-bit sample rate index; values 13 to 15 fall outside the array and throw
     ''' IndexOutOfRangeException.
     ''' </summary>
-    Public SAMPLERATESAAC() As Integer = New Integer() {96000, 88200, 64000, 48000, 44100, 32000, 24000, 22050, 16000, 12000, 11025, 8000, 14700}
+    Public SAMPLERATESAAC() As Integer = New Integer() {96000, 88200, 64000, 48000, 44100, 32000, 24000, 22050, 16000, 12000, 11025, 8000, 7350}
     Public mProfile As String = "AAC"
     Public mBitrateSum As Long = 0
     Public mBitRate As Integer = 128  ' in kbps
@@ -87,7 +87,8 @@ Public Class AacAnalyzer
         hdr = hdr << 4
 
         mSampleRate = SAMPLERATESAAC(_sampleRateIndex)
-        mProfile = SAMPLEPROFILES(_aacProfile)
+        ' Object types past LTP, such as 5 (HE-AAC), keep the profile name "AAC".
+        If _aacProfile < SAMPLEPROFILES.Length Then mProfile = SAMPLEPROFILES(_aacProfile)
         ' The channel count stays 2 here whatever _channelConfig holds; only AnalyzeFrame copies
         ' the config value.
         mChannel = 2
@@ -227,8 +228,9 @@ ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
                     ' mode
                     Dim mode As Integer = (&H60 And SaMp(1)) >> 5 'BitWiseTest 01100000
 
-                    ' composante normale
-                    Dim bits As Integer = Val(16 & SaMp(1)) >> 4 'BitWiseTest 11110000
+                    ' composante normale: the offsets added below already count every bit from
+                    ' the start of the frame, so the count starts at 0.
+                    Dim bits As Integer = 0
 
                     ' unary
                     Dim gainitem As Integer
@@ -248,14 +250,16 @@ ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
 
                     End If
 
-                    ' With unaryoffset equal to 1, skipmode always ends at 7, so the skip is
-                    ' gainitem * 8 bits.
+                    ' With unaryoffset equal to 1, skipmode ends at 7 for eight short windows, so
+                    ' the skip is gainitem * 8 bits; a long window has one group, gainitem bits.
                     If unaryoffset = 1 Then
 
                         Dim skipmode As Integer
-                        For x As Integer = 0 To 7
-                            If (unaryoffset And (1 << x)) = 0 Then skipmode += 1
-                        Next
+                        If mode = 2 Then
+                            For x As Integer = 0 To 7
+                                If (unaryoffset And (1 << x)) = 0 Then skipmode += 1
+                            Next
+                        End If
 
                         Dim nskipmode As Integer = 1 + skipmode
                         Dim lenunary As Integer = gainitem * nskipmode
@@ -433,8 +437,7 @@ ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
     End Function
 
     ''' <summary>
-    ''' Rates not listed, including 12000, 11025 and 8000, fall through and return 0, the same as
-    ''' 96000.
+    ''' Rates not listed fall through and return 0, the same as 96000.
     ''' </summary>
     Public Function getIndexFromSampleRate(ByVal rate As Integer) As Integer
 
@@ -457,6 +460,14 @@ ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
                 Return 7
             Case 16000
                 Return 8
+            Case 12000
+                Return 9
+            Case 11025
+                Return 10
+            Case 8000
+                Return 11
+            Case 7350
+                Return 12
         End Select
 
     End Function

@@ -40,7 +40,7 @@ Public Class Mp3Demuxer
         Dim stream As System.IO.FileStream
         Dim reader As IO.BinaryReader
         stream = Nothing '//It's good practice to always return a value 
-        stream = New IO.FileStream(input, IO.FileMode.Open)
+        stream = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         reader = New IO.BinaryReader(stream)
         Dim Buff(3) As Byte
         Dim q As Long = 0
@@ -119,7 +119,7 @@ loc00:
         Dim stream As System.IO.FileStream
         Dim reader As IO.BinaryReader
         stream = Nothing '//It's good practice to always return a value 
-        stream = New IO.FileStream(input, IO.FileMode.Open)
+        stream = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         reader = New IO.BinaryReader(stream)
         Dim Buff(3) As Byte
 
@@ -185,7 +185,7 @@ loc00:
         Dim stream As System.IO.FileStream
         Dim reader As IO.BinaryReader
         stream = Nothing '//It's good practice to always return a value 
-        stream = New IO.FileStream(input, IO.FileMode.Open)
+        stream = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         reader = New IO.BinaryReader(stream)
         Dim Buff(3) As Byte
 

@@ -61,7 +61,7 @@ Public Class Mpg2Demuxer
         ReDim Langs(0)
         Dim mpeg2Stream As Boolean = False
         Dim inFile As System.IO.FileStream = Nothing
-        inFile = New System.IO.FileStream(input, IO.FileMode.Open)
+        inFile = New System.IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         Dim reader As New IO.BinaryReader(inFile)
         Dim buffer() As Byte
         Dim bufferlen As Long = 0
@@ -160,7 +160,7 @@ Public Class Mpg2Demuxer
         outFile = New IO.FileStream(tempFile, IO.FileMode.Create)
         writer2 = New IO.BinaryWriter(outFile)
         Dim inFile As System.IO.FileStream = Nothing
-        inFile = New System.IO.FileStream(input, IO.FileMode.Open)
+        inFile = New System.IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         reader = New IO.BinaryReader(inFile)
         Dim buffer() As Byte
         Dim bufferlen As Long = 0
@@ -179,7 +179,7 @@ Public Class Mpg2Demuxer
                 ' 0 the loop ends and the tail is left unread.
                 If inFile.Position + bufferlen > inFile.Length Then
                     Dim ShortBUFFER As Double = ((inFile.Length - inFile.Position) / PacksPerRead) - 0.5
-                    NumberofReads = Math.Round(ShortBUFFER)
+                    NumberofReads = Math.Round(ShortBUFFER, MidpointRounding.AwayFromZero)
                     bufferlen = PacksPerRead * NumberofReads
                     buffer = reader.ReadBytes(bufferlen)
                 Else
@@ -226,7 +226,8 @@ Public Class Mpg2Demuxer
             inFile.Close()
             writer2.Close()
             outFile.Close()
-            Return tempFile
+            ' No track path: scanInfo then recognises nothing.
+            Return ""
         Finally
         End Try
     End Function

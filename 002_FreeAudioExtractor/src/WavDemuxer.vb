@@ -24,7 +24,7 @@ Public Class WavDemuxer
     ''' </summary>
     Public Function isWAVFormat(ByVal input As String) As Boolean
         Dim inFile As System.IO.FileStream = Nothing
-        inFile = New System.IO.FileStream(input, IO.FileMode.Open)
+        inFile = New System.IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         Dim reader As New System.IO.BinaryReader(inFile)
         Dim bytes As Byte() = New Byte(3) {}
         Try
@@ -70,7 +70,7 @@ Public Class WavDemuxer
     Public Function scanRaw(ByVal input As String) As Boolean
         Dim completed As Boolean = True
         Dim inFile As System.IO.FileStream = Nothing
-        inFile = New System.IO.FileStream(input, IO.FileMode.Open)
+        inFile = New System.IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         Dim reader As New System.IO.BinaryReader(inFile)
         Dim bytes As Byte() = New Byte(3) {}
         Try
@@ -81,8 +81,8 @@ Public Class WavDemuxer
             Do Until inFile.Position >= inFile.Length
                 buffer = reader.ReadBytes(audioFormat.mFrameBytes)
                 ' The last argument is the frame's start offset. For example, with 4096-byte
-                ' frames the first read ends at 4140 and passes 44.
-                audioFormat.AnalyzeFrame(buffer, audioFormat.mFrameBytes, inFile.Position - audioFormat.mFrameBytes)
+                ' frames the first read ends at 4140 and passes 44. The last read may be shorter.
+                audioFormat.AnalyzeFrame(buffer, buffer.Length, inFile.Position - buffer.Length)
                 ' Cancelling throws so that the Catch closes both streams and returns False.
                 If cancelAdder = True Then
                     Throw New Exception("cancelled")

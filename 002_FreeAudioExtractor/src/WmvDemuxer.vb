@@ -29,6 +29,7 @@ Public Class WmvDemuxer
         myWMV.isWMV(input, result)
         ' A result of 0 means the library did not recognise the file.
         If result = 0 Then
+            myWMV.safeUnload()
             HASAudio = False
             Return False
         End If

@@ -18,7 +18,7 @@ Public Class flvMetaDataReader
         Dim Filesize As Double = 0
         Dim CreationDate As DateTime = Nothing
 
-        Dim readFileStream As FileStream = New FileStream(path, FileMode.Open)
+        Dim readFileStream As FileStream = New FileStream(path, FileMode.Open, FileAccess.Read)
 
         Try
             ' Eleven bytes are allocated but only ten are read. Mid keeps the first ten

@@ -282,7 +282,8 @@ Partial Public Class main
             Else
                 Dim pBCount As Long
                 pBCount = 0
-                ' Columns 0 to 3 are summed to find the left edge of column 4, where the bars sit.
+                ' Columns 0 to 3 are summed to find the left edge of column 4, where the bars sit;
+                ' each row's X adds the horizontal scroll.
                 For i = 0 To 3
                     pBCount = pBCount + ListViewFile.Columns(i).Width
                 Next i
@@ -290,7 +291,7 @@ Partial Public Class main
                     Dim rcItem As New Rectangle
                     rcItem = ListViewFile.Items(i).Bounds
                     ' Rows whose top is under 15 pixels are hidden instead of moved.
-                    If (rcItem.Y >= 15) Then ProgressBars(i).SetBounds(pBCount, rcItem.Y + 2, ListViewFile.Columns(4).Width, rcItem.Height - 4)
+                    If (rcItem.Y >= 15) Then ProgressBars(i).SetBounds(rcItem.X + pBCount, rcItem.Y + 2, ListViewFile.Columns(4).Width, rcItem.Height - 4)
                     ProgressBars(i).Visible = (rcItem.Y >= 15)
                 Next
             End If
@@ -396,9 +397,8 @@ Partial Public Class main
     Private Sub main_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Dim aProcess() As Process = Process.GetProcesses()
         For i = 0 To UBound(aProcess)
-            ' Every process with this name is killed, including the current one and any other
-            ' running instance.
-            If aProcess(i).ProcessName.ToUpper(New System.Globalization.CultureInfo("fr-FR", False)) = "FREEAUDIOEXTRACTOR" Then
+            ' Only the current process is killed; another running instance is left alone.
+            If aProcess(i).ProcessName.ToUpper(New System.Globalization.CultureInfo("fr-FR", False)) = "FREEAUDIOEXTRACTOR" AndAlso aProcess(i).Id = Process.GetCurrentProcess().Id Then
                 aProcess(i).Kill()
             End If
         Next
@@ -443,7 +443,7 @@ Partial Public Class main
 
             ' Bars are disposed before the lists are cleared, while they still match the rows.
             For index As Integer = 0 To ProgressBars.Length - 1
-                ProgressBars(index).Dispose()
+                If ProgressBars(index) IsNot Nothing Then ProgressBars(index).Dispose()
                 ProgressBars(index) = Nothing
             Next
             Dim mTempo As soundfiles

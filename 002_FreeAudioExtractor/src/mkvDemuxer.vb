@@ -167,7 +167,7 @@ Public Class MKVDemuxer
             Dim stream As System.IO.FileStream
             Dim reader As IO.BinaryReader
             stream = Nothing '//It's good practice to always return a value 
-            stream = New IO.FileStream(input, IO.FileMode.Open)
+            stream = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
             reader = New IO.BinaryReader(stream)
             Dim Buff(3) As Byte
 
@@ -297,10 +297,12 @@ SkipProcess:
                             If gatheredFrame(0) = 255 Then
                                 'correct
                             Else
-                                ' FindLag returns 0 when nothing matches, which puts lag +
-                                ' _bitReporter back at the start of the sample.
+                                ' FindLag returns 0 when nothing matches, the only meaning 0
+                                ' can have here, since the search starts on a byte that is not
+                                ' 255. The rest of the sample is then skipped, as when the next
+                                ' header lies too close to its end.
                                 lag = FindLag(frame, subtitleSize, lag + _bitReporter) - _bitReporter
-                                If (lag + _bitReporter + 12) > subtitleSize Then
+                                If (lag + _bitReporter) = 0 OrElse (lag + _bitReporter + 12) > subtitleSize Then
                                     Continue For
                                 Else
                                     Array.Copy(frame, lag + _bitReporter, gatheredFrame, 0, 12)

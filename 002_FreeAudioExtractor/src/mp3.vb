@@ -207,13 +207,14 @@ Public Class mp3
                 mFrameLen = (mFrameBytes * (mBitRate) * 1000) / mSampleRate + mPadding
                 Dim noGainChange As Boolean = False
                 ' Both top bits of byte 3 set marks a single-channel frame. The gain bits sit at
-                ' different positions for each channel mode and version.
+                ' different positions for each channel mode and version: the first global gain
+                ' of the side information that follows the 4-byte header.
                 If ((xbData(3) - 256) And &HC0) = 192 Then
                     mChannel = 1
                     If mMpgVersion = 1 Then
-                        mGain = ((xbData2(10) And &H1) << 7) + ((xbData2(11) And &HFE) >> 1)
+                        mGain = ((xbData2(8) And &H1) << 7) + ((xbData2(9) And &HFE) >> 1)
                     Else
-                        mGain = ((xbData2(9) And &H3) << 6) + ((xbData2(10) And &HFC) >> 2)
+                        mGain = ((xbData2(7) And &H3) << 6) + ((xbData2(8) And &HFC) >> 2)
                     End If
                 Else
                     mChannel = 2
@@ -226,7 +227,7 @@ Public Class mp3
                             mGain = ((xbData2(9) And &H7F) << 1) + ((xbData2(10) And &H80) >> 7)
                         End If
                     Else
-                        mGain = ((xbData2(9) And &H7F) << 1) + ((xbData2(10) And &H80) >> 7)
+                        mGain = ((xbData2(7) And &H1) << 7) + ((xbData2(8) And &HFE) >> 1)
                     End If
                 End If
                 ReDim xbData2(0)

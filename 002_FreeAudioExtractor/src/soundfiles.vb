@@ -208,7 +208,8 @@ Public Class soundfiles
                 myStream = New IO.FileStream(outFileName, IO.FileMode.Create)
                 myWrite = New IO.BinaryWriter(myStream)
                 ' ReDim takes an upper bound, so the buffer gets one byte more than the first
-                ' frame. It grows below when a longer frame appears.
+                ' frame. It grows below when a frame as long as the buffer appears, as an AAC
+                ' source reads one byte more than the frame.
                 ReDim byteout(myDemuxer.audioFormat.mFrameLens(0))
                 ConverterMaxValue = 100
                 oldCurrentValue = 0
@@ -241,7 +242,7 @@ Public Class soundfiles
                         aac_Maxbuffer = myDemuxer.audioFormat.getAACHeader(aacLen)
                         myWrite.Write(aac_Maxbuffer, 1, 7)
                     End If
-                    If myDemuxer.audioFormat.mFrameLens(i) > byteout.GetLength(0) Then
+                    If myDemuxer.audioFormat.mFrameLens(i) >= byteout.GetLength(0) Then
                         If myDemuxer.FORMATENTRY = "AAC" Then
                             aacLen = myDemuxer.audioFormat.mFrameLens(i) + 1
                         Else
@@ -269,7 +270,8 @@ Public Class soundfiles
                     If written2 < 0 Then written2 = 0
                     myWrite.Write(byteout, 0, written2)
                     Dim pos_cpct As Double = i - xStartSample
-                    pos_cpct /= (xEndSample - xStartSample)
+                    ' A selection of one frame is done once that frame is copied.
+                    pos_cpct = If(xEndSample > xStartSample, pos_cpct / (xEndSample - xStartSample), 1)
                     pos_cpct *= 100
                     ConverterCurValue = Math.Round(pos_cpct)
                     ' When a conversion follows, this copy pass covers only the first half of the
@@ -294,23 +296,25 @@ Public Class soundfiles
         'to write
         retrieveTag()
         ' retrieveTag has just filled the tag fields that convertNow passes to the WMA and OGG
-        ' encoders. A cancel clears mCONVERTING, so no conversion runs.
+        ' encoders. A cancel clears mCONVERTING, so no conversion runs and the temporary copy is
+        ' deleted.
         If needconvert And mCONVERTING Then
             convertNow(outFileName, ConverterCurValue, written)
+        ElseIf needconvert And written Then
+            IO.File.Delete(outFileName)
         End If
         ' ID3v1 tags are written only to MP3 or WAV output. OGG and WMA receive their tags through
         ' the converter.
-        If (mModeOut = 2 Or mModeOut = 1 Or (myDemuxer.mOutFormat = "MP3" And mModeOut = 0) Or (myDemuxer.mOutFormat = "WAV" And mModeOut = 0)) Then
+        If (mModeOut = 2 Or mModeOut = 1 Or (myDemuxer.mOutFormat = "MP3" And mModeOut = 0) Or (myDemuxer.mOutFormat = "WAV" And mModeOut = 0)) And IO.File.Exists(taggableFileName) Then
             myTag = New id3v1(taggableFileName)
             myTag(id3v1.FrameTypes.Album) = m_album
             myTag(id3v1.FrameTypes.Artist) = m_artist
             myTag(id3v1.FrameTypes.Comment) = m_comment
             myTag(id3v1.FrameTypes.Title) = m_title
             myTag(id3v1.FrameTypes.Track) = m_track
-            ' A genre of up to 3 characters is taken as an ID3v1 genre number. A longer one is
-            ' matched against the genre list by position, and if nothing matches the genre is left
-            ' unset.
-            If Len(m_genre) <= 3 Then
+            ' A genre of up to 3 digits is taken as an ID3v1 genre number. A name is matched
+            ' against the genre list by position, and if nothing matches the genre is left unset.
+            If Len(m_genre) <= 3 And Not m_genre Like "*[!0-9]*" Then
                 myTag(id3v1.FrameTypes.Genre) = Val(m_genre)
             Else
                 For int_cpct As Integer = 0 To tagfrm.genreText.Items.Count - 1
@@ -418,7 +422,7 @@ Public Class soundfiles
         ElseIf mModeOut = 5 Then
             ' Rock is the fallback when no list entry matches.
             Dim genre As String = "Rock"
-            If Len(m_genre) <= 3 Then
+            If Len(m_genre) <= 3 And Not m_genre Like "*[!0-9]*" Then
                 For genreIdx As Integer = 0 To tagfrm.genreText.Items.Count - 1
                     ' Val turns an empty genre into 0, so it selects the first list entry.
                     If Val(m_genre) = genreIdx Then
@@ -796,7 +800,7 @@ Public Class soundfiles
             Dim beyond As Long = 0
             lengthloaded = 0
             If myDemuxer.mOutFormat = "WAV" Then
-                setHeaderWav(buffer, Ts)
+                setHeaderWav(buffer, Ts - 44)
                 beyond += 44
             End If
 
@@ -821,7 +825,8 @@ Public Class soundfiles
             End While
             _fs.Close()
         Catch ex As Exception
-
+            ' DoPlay must not play a window that was not loaded.
+            Throw
         Finally
             ' This is cleared on every exit. While it is True, DoPlay skips the time display and
             ' visualisation.
@@ -958,12 +963,13 @@ StartRe:
         Catch ex As Exception
 
         Finally
-            ' This runs on every exit, including errors and early exits, so the markers, the BASS
-            ' output and the play button are always reset.
+            ' This runs on every exit, including errors and early exits, so the pinned buffer, the
+            ' markers, the BASS output and the play button are always reset.
             MOVINGPLAYCURSOR = False
             If Not mOut Is Nothing Then
                 mOut.drawStartEndMarkers(True)
             End If
+            If _hGCFile.IsAllocated Then _hGCFile.Free()
             Bass.BASS_Stop()
             mPlaying = False
             myMain.ActivePlaying(3)

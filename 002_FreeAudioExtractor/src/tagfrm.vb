@@ -15,9 +15,9 @@ Public Class tagfrm
         albumText.Text = myFile.m_album
         artistText.Text = myFile.m_artist
         titleText.Text = myFile.m_title
-        ' A genre of up to three characters is read as a list position, e.g. "8" selects Jazz; Val
-        ' gives 0 for non-numeric text.
-        If Len(myFile.m_genre) <= 3 Then
+        ' A genre of up to three digits is read as a list position, e.g. "8" selects Jazz; Val
+        ' gives 0 for an empty genre. A name, however short, is looked up below.
+        If Len(myFile.m_genre) <= 3 And Not myFile.m_genre Like "*[!0-9]*" Then
             Dim genreIndex As Integer = Val(myFile.m_genre)
             ' Out-of-range positions fall back to 12, which the list holds as Other.
             If genreIndex < 0 OrElse genreIndex >= genreText.Items.Count Then genreIndex = 12

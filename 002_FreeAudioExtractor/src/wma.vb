@@ -32,7 +32,6 @@ Public Class wma
     End Sub
     '--------------------------------------------------------------------------------------------------------------------------------
     Public Sub redimTabsAfterPass()
-        ' mCurrentSample never advances here, so this keeps only slot 0 of each table.
         mTotalAudioSamples = mCurrentSample
         ReDim Preserve mFrameOffsets(mCurrentSample)
         ReDim Preserve mFrameLens(mCurrentSample)
@@ -48,6 +47,7 @@ Public Class wma
             mFrameLens(index) = 0
             mFrameGains(index) = inGain
             mFrameDuration(index) = inPosi
+            mCurrentSample = index + 1
             Return True
         Catch ex As Exception
             Return False

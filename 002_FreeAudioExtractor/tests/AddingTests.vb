@@ -39,8 +39,36 @@ Public Class AddingTests
         Assert.Equal(0, File.ReadAllBytes(wav)(4))
         ' Checked first, so that a refused file fails here and shows no message box.
         Assert.Equal(1, New soundfiles().scanInfo(wav))
-        Add(m, wav)
+        Dim lens() As Long = Add(m, wav).myDemuxer.audioFormat.mFrameLens
         Assert.Equal("00:06", m.ListViewFile.Items(0).SubItems(2).Text)
+        ' The data does not end on a whole frame: the last frame is as short as what is left.
+        Assert.Equal(New FileInfo(wav).Length - 44, lens.Sum())
+    End Sub
+
+    <Fact>
+    Public Sub A_file_another_program_holds_open_for_reading_is_read()
+        Dim two As String = "-f lavfi -i sine=duration=3 -ac 2 "
+        For Each file As String In {Make("held.mp3", two & "-c:a libmp3lame"), Make("held.mkv", two & "-c:a libmp3lame"),
+                                    Make("held.vob", two & "-c:a ac3 -f dvd"), Make("held.wav", two & "-c:a pcm_s16le"),
+                                    Make("held.ac3", two & "-c:a ac3"), Make("held.aac", two & "-c:a aac")}
+            Using held As New FileStream(file, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Assert.Equal(1, New soundfiles().scanInfo(file))
+            End Using
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub A_steady_tone_keeps_a_steady_level_in_mono_and_low_rate_MP3_and_in_AAC()
+        For Each file As String In {Make("mono.mp3", "-f lavfi -i sine=duration=3 -ac 1 -c:a libmp3lame"),
+                                    Make("lsf.mp3", "-f lavfi -i sine=duration=3 -ac 2 -ar 22050 -c:a libmp3lame"),
+                                    Make("lsfmono.mp3", "-f lavfi -i sine=duration=3 -ac 1 -ar 22050 -c:a libmp3lame"),
+                                    Make("steady.aac", "-f lavfi -i sine=duration=3 -ac 2 -c:a aac")}
+            Dim sound As New soundfiles
+            Assert.Equal(1, sound.scanInfo(file))
+            Dim gains() As Integer = sound.myDemuxer.audioFormat.mFrameGains
+            Dim steady = gains.Skip(5).Take(CInt(sound.myDemuxer.audioFormat.mTotalAudioSamples) - 10)
+            Assert.InRange(steady.Max() - steady.Min(), 0, 30)
+        Next
     End Sub
 
     <Fact>

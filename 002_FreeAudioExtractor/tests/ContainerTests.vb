@@ -70,6 +70,24 @@ Public Class ContainerTests
     End Sub
 
     <Fact>
+    Public Sub An_MKV_sample_with_no_header_after_its_first_frame_is_passed_over()
+        Dim mkv As String = Video("bad.mkv", "-c:v mpeg4 -c:a libmp3lame -ar 44100 -b:a 128k")
+        Dim data() As Byte = File.ReadAllBytes(mkv)
+        ' The 30th frame's header says 64 kbps: its sample then holds half a frame of other bytes.
+        Dim found As Integer = 0
+        For i As Integer = 0 To data.Length - 3
+            If data(i) = &HFF And data(i + 1) = &HFB And (data(i + 2) Or 2) = &H92 Then found += 1
+            If found = 30 Then data(i + 2) = &H50 : Exit For
+        Next
+        File.WriteAllBytes(mkv, data)
+        Dim sound As New soundfiles
+        Dim scan As Threading.Tasks.Task(Of Long) = Threading.Tasks.Task.Run(Function() sound.scanInfo(mkv))
+        Assert.True(scan.Wait(20000))
+        Assert.Equal(1, scan.Result)
+        Assert.InRange(sound.Duration, 4, 6)
+    End Sub
+
+    <Fact>
     Public Sub A_video_without_audio_gives_101()
         Dim file As String = Make("silent.mp4", "-f lavfi -i testsrc=size=160x120:rate=10:duration=2 -c:v mpeg4")
         Assert.Equal(101, New soundfiles().scanInfo(file))

@@ -29,6 +29,12 @@ Public Class SavingTests
         Assert.Equal("7", tag(id3v1.FrameTypes.Track))
         Assert.False(m.ListViewFile.Items(0).Checked)
         Assert.Equal(100, m.ProgressBars(0).Value)
+        ' A selection of a single frame.
+        sound.xStartSample = 30
+        sound.xEndSample = 30
+        saved = Save(m, sound, 0)
+        Assert.Equal(Bytes(sound, 30, 30) + 128, New FileInfo(saved).Length)
+        Assert.Equal(100, m.ProgressBars(0).Value)
     End Sub
 
     <Fact>
@@ -54,6 +60,18 @@ Public Class SavingTests
         Dim saved As String = Save(m, sound, 0)
         Assert.Equal("aac,44100,2", Probe(saved, "stream=codec_name,sample_rate,channels"))
         Assert.Equal(Bytes(sound, 0, 85) + 86 * 7, New FileInfo(saved).Length)
+        ' Frames of 100 bytes, but for the second, one byte longer than the first.
+        Dim aac As New AacAnalyzer
+        aac.getSpecificFromData(&H12, &H10)
+        Dim made As String = Path.Combine(Folder, "sizes.aac")
+        Using out As New BinaryWriter(File.Create(made))
+            For i As Integer = 0 To 29
+                out.Write(aac.getAACHeader(If(i = 1, 101, 100)), 1, 7)
+                out.Write(New Byte(If(i = 1, 100, 99)) {})
+            Next
+        End Using
+        sound = Selected(m, made, 1, 10)
+        Assert.Equal(Bytes(sound, 1, 10) + 10 * 7, New FileInfo(Save(m, sound, 0)).Length)
     End Sub
 
     <Fact>
@@ -111,16 +129,48 @@ Public Class SavingTests
         sound.m_artist = "Artist"
         sound.m_comment = ""
         sound.m_track = "2"
-        sound.m_genre = "17"
         sound.TagGetDone = True
         ' LAME counts as found, as with a lame_enc.dll in the program's folder.
         mlameFound = True
         m.UpdateMp3Enable()
-        For Each mode As Integer In {5, 1}
-            Dim saved As String = Save(m, sound, mode)
-            Dim tags As String = Run("ffprobe", "-v error -show_entries format_tags -of compact=p=0 " & saved)
-            Assert.Equal("tag:artist=Artist|tag:genre=Rock|tag:title=New|tag:track=2", String.Join("|", tags.Split("|"c).Where(Function(t) Not t.StartsWith("tag:encoder=")).OrderBy(Function(t) t)))
+        ' A genre's number, and a name as short as a number.
+        For Each genre As String() In {New String() {"17", "Rock"}, New String() {"Pop", "Pop"}}
+            sound.m_genre = genre(0)
+            For Each mode As Integer In {5, 1}
+                Dim saved As String = Save(m, sound, mode)
+                Dim tags As String = Run("ffprobe", "-v error -show_entries format_tags -of compact=p=0 " & saved)
+                Assert.Equal("tag:artist=Artist|tag:genre=" & genre(1) & "|tag:title=New|tag:track=2", String.Join("|", tags.Split("|"c).Where(Function(t) Not t.StartsWith("tag:encoder=")).OrderBy(Function(t) t)))
+            Next
         Next
+    End Sub
+
+    <Fact>
+    Public Sub The_tag_dialog_shows_a_short_genre_name_and_saves_its_number()
+        MainForm()
+        Dim sound As New soundfiles
+        sound.m_genre = "Pop"
+        Dim dialog As New tagfrm
+        dialog.myFile = sound
+        dialog.Show()
+        Assert.Equal("Pop", dialog.genreText.Text)
+        dialog.Button1.PerformClick()
+        Assert.Equal("13", sound.m_genre)
+    End Sub
+
+    <Fact>
+    Public Sub Closing_the_window_leaves_another_running_instance_alone()
+        ' Under Mono another instance shows as mono-sgen: a process of the program's name stands
+        ' for it, as Windows names one.
+        Dim program As String = Path.Combine(Folder, "FreeAudioExtractor")
+        Directory.CreateDirectory(Folder)
+        Run("cp", "/bin/sleep " & program)
+        Dim other As Process = Process.Start(New ProcessStartInfo(program, "60") With {.UseShellExecute = False})
+        Try
+            GetType(main).GetMethod("main_FormClosed", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainForm(), New Object() {Nothing, Nothing})
+            Assert.False(other.WaitForExit(1000))
+        Finally
+            If Not other.HasExited Then other.Kill()
+        End Try
     End Sub
 
     <Fact>

@@ -10,6 +10,23 @@ Public Class SharedCodeTests
         Dim header() As Byte = aac.getAACHeader(100)
         ' Sync, LC, 44100, 2 channels, frame length 107, buffer fullness 0x7FF.
         Assert.Equal(New Byte() {0, &HFF, &HF1, &H50, &H80, &HD, &H7F, &HFC}, header)
+        ' Object type 5 (HE-AAC), 24000 Hz.
+        aac = New AacAnalyzer
+        aac.getSpecificFromData(&H2B, &H10)
+        Assert.Equal(24000, aac.mSampleRate)
+        Assert.Equal("AAC", aac.mProfile)
+    End Sub
+
+    <Fact>
+    Public Sub The_WMA_tables_keep_every_frame_analysed()
+        Dim wma As New wma
+        wma.setTotalFrames(10)
+        For i As Integer = 0 To 2
+            wma.AnalyzeFrame(i + 1, 0, i * 100, i)
+        Next
+        wma.redimTabsAfterPass()
+        Assert.Equal(3, wma.mTotalAudioSamples)
+        Assert.Equal(New Integer() {1, 2, 3, 0}, wma.mFrameGains)
     End Sub
 
     <Fact>
