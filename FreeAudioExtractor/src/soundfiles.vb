@@ -63,8 +63,7 @@ Public Class soundfiles
     Public _mStopped As Boolean
     Public mCurrentPosPlayer As Double
     ''' <summary>
-    ''' This is the length in seconds of each in-memory playback window. DoPlay advances the window
-    ''' by a literal 60, so the two values have to change together.
+    ''' This is the length in seconds of each in-memory playback window.
     ''' </summary>
     Private Const SECONDBUFFERING As Integer = 60
     Dim MOVINGPLAYCURSOR As Boolean
@@ -109,7 +108,6 @@ Public Class soundfiles
     Private Sub doExtract()
         Dim byteout() As Byte
         Dim written As Boolean = True
-        Dim WAVFile As Boolean = False
         Dim outFileName As String
         Dim needconvert As Boolean
         baseStat = 0
@@ -147,26 +145,19 @@ Public Class soundfiles
             needconvert = True
             outFileName = FileName
         Else
-            Dim outpath As String
             If mModeOut = 2 Then
-                outpath = ".wav"
                 needconvert = True
-                WAVFile = True
             End If
             If mModeOut = 4 Then
-                outpath = ".flac"
                 needconvert = True
             End If
             If mModeOut = 1 Then
-                outpath = ".mp3"
                 needconvert = True
             End If
             If mModeOut = 3 Then
-                outpath = ".ogg"
                 needconvert = True
             End If
             If mModeOut = 5 Then
-                outpath = ".wma"
                 needconvert = True
             End If
             ' In mode 0 the raw copy is the final output, needconvert stays False and convertNow
@@ -187,7 +178,7 @@ Public Class soundfiles
             End If
             taggableFileName = outFileName
             Dim DemuxStartSample As Long
-            Dim aac_Maxbuffer() As Byte
+            Dim aacHeader() As Byte
             Dim aacLen As Integer
             iTerator = mStartSample
             ' xStartSample is a frame index, and this is the byte offset of that frame in the
@@ -221,10 +212,10 @@ Public Class soundfiles
                     For j As Integer = xStartSample To xEndSample
                         lenheader += myDemuxer.audioFormat.mFrameLens(j)
                     Next
-                    Dim moduloFrame() As Byte
-                    ReDim moduloFrame(44)
-                    setHeaderWav(moduloFrame, lenheader)
-                    myWrite.Write(moduloFrame, 0, 44)
+                    Dim wavHeader() As Byte
+                    ReDim wavHeader(44)
+                    setHeaderWav(wavHeader, lenheader)
+                    myWrite.Write(wavHeader, 0, 44)
                 End If
                 Dim i As Integer
                 For i = xStartSample To xEndSample
@@ -232,15 +223,15 @@ Public Class soundfiles
                     If Not mCONVERTING Then Exit For
                     ' Each raw AAC frame is preceded by a 7-byte header taken from index 1 of what
                     ' getAACHeader returns. For non-AAC containers, the length given to the header
-                    ' is one less, which matches written2 below.
+                    ' is one less, which matches bytesToWrite below.
                     If myDemuxer.mOutFormat = "AAC" Then
                         If myDemuxer.FORMATENTRY = "AAC" Then
                             aacLen = myDemuxer.audioFormat.mFrameLens(i)
                         Else
                             aacLen = myDemuxer.audioFormat.mFrameLens(i) - 1
                         End If
-                        aac_Maxbuffer = myDemuxer.audioFormat.getAACHeader(aacLen)
-                        myWrite.Write(aac_Maxbuffer, 1, 7)
+                        aacHeader = myDemuxer.audioFormat.getAACHeader(aacLen)
+                        myWrite.Write(aacHeader, 1, 7)
                     End If
                     If myDemuxer.audioFormat.mFrameLens(i) >= byteout.GetLength(0) Then
                         If myDemuxer.FORMATENTRY = "AAC" Then
@@ -260,20 +251,20 @@ Public Class soundfiles
                         aacLen = myDemuxer.audioFormat.mFrameLens(i)
                     End If
                     dataread = _fs.Read(byteout, 0, aacLen)
-                    ' written2 is the number of frame bytes that reach the output. For AAC output
-                    ' from a non-AAC container it is one byte shorter, and it is clamped so it is
-                    ' never negative.
-                    Dim written2 As Long = myDemuxer.audioFormat.mFrameLens(i)
+                    ' bytesToWrite is the number of frame bytes that reach the output. For AAC
+                    ' output from a non-AAC container it is one byte shorter, and it is clamped so it
+                    ' is never negative.
+                    Dim bytesToWrite As Long = myDemuxer.audioFormat.mFrameLens(i)
                     If myDemuxer.mOutFormat = "AAC" And myDemuxer.FORMATENTRY <> "AAC" Then
-                        written2 -= 1
+                        bytesToWrite -= 1
                     End If
-                    If written2 < 0 Then written2 = 0
-                    myWrite.Write(byteout, 0, written2)
-                    Dim pos_cpct As Double = i - xStartSample
+                    If bytesToWrite < 0 Then bytesToWrite = 0
+                    myWrite.Write(byteout, 0, bytesToWrite)
+                    Dim donePercent As Double = i - xStartSample
                     ' A selection of one frame is done once that frame is copied.
-                    pos_cpct = If(xEndSample > xStartSample, pos_cpct / (xEndSample - xStartSample), 1)
-                    pos_cpct *= 100
-                    ConverterCurValue = Math.Round(pos_cpct)
+                    donePercent = If(xEndSample > xStartSample, donePercent / (xEndSample - xStartSample), 1)
+                    donePercent *= 100
+                    ConverterCurValue = Math.Round(donePercent)
                     ' When a conversion follows, this copy pass covers only the first half of the
                     ' progress bar. Example: 60% of the frames copied shows as 30.
                     If needconvert Then
@@ -317,9 +308,9 @@ Public Class soundfiles
             If Len(m_genre) <= 3 And Not m_genre Like "*[!0-9]*" Then
                 myTag(id3v1.FrameTypes.Genre) = Val(m_genre)
             Else
-                For int_cpct As Integer = 0 To tagfrm.genreText.Items.Count - 1
-                    If m_genre = tagfrm.genreText.Items.Item(int_cpct) Then
-                        myTag(id3v1.FrameTypes.Genre) = int_cpct.ToString()
+                For genreIdx As Integer = 0 To tagfrm.genreText.Items.Count - 1
+                    If m_genre = tagfrm.genreText.Items.Item(genreIdx) Then
+                        myTag(id3v1.FrameTypes.Genre) = genreIdx.ToString()
                         Exit For
                     End If
                 Next
@@ -339,7 +330,6 @@ Public Class soundfiles
             Dim taginstance As New bassTagRet
             taginstance.getTag(myDemuxer, FileName, m_album, m_artist, m_comment, m_genre, m_title, m_track, m_year)
             TagGetDone = True
-            taginstance = Nothing
         End If
         If m_track = "" Then
             Dim myTag As New id3v1(FileName)
@@ -575,19 +565,18 @@ Public Class soundfiles
         End Try
     End Sub
     ''' <summary>
-    ''' percent is used as a frame index here. MOVINGPLAYCURSOR drops clicks that arrive while one
-    ''' is being handled. A click past the selection end jumps back to the selection start.
+    ''' MOVINGPLAYCURSOR drops clicks that arrive while one is being handled. A click past the
+    ''' selection end jumps back to the selection start.
     ''' </summary>
-    Private Sub mOut_clickOn(ByVal percent As Double, ByVal myDemux As Object) Handles mOut.clickOn
+    Private Sub mOut_clickOn(ByVal frameIndex As Double, ByVal myDemux As Object) Handles mOut.clickOn
         Try
             If myDemux.Equals(myDemuxer) Then
                 If MOVINGPLAYCURSOR Then Exit Try
                 MOVINGPLAYCURSOR = True
-                If percent < xStartSample Then percent = xStartSample
-                If xEndSample > 0 AndAlso percent > xEndSample Then percent = xStartSample
+                If frameIndex < xStartSample Then frameIndex = xStartSample
+                If xEndSample > 0 AndAlso frameIndex > xEndSample Then frameIndex = xStartSample
                 If Mid(myDemuxer.mOutFormat, 1, 3) = "WMA" Then
-                    Dim _mCurrentPosPlayer As Double = myDemuxer.audioFormat.mFrameDuration(percent) / 1000
-                    Bass.BASS_ChannelSetPosition(Stream, _mCurrentPosPlayer)
+                    Bass.BASS_ChannelSetPosition(Stream, myDemuxer.audioFormat.mFrameDuration(frameIndex) / 1000)
                     MOVINGPLAYCURSOR = False
                     mASKSTOPReload = False
                     mCurrentPosPlayer = 0
@@ -598,8 +587,8 @@ Public Class soundfiles
                 _mEndPlayTime = 0
                 alreadyPlayed = 0
                 mCurrentPosPlayer = 0
-                mStartSample = percent
-                _calcTimeDeb = myDemuxer.audioFormat.mFrameDuration(percent) / 1000
+                mStartSample = frameIndex
+                _calcTimeDeb = myDemuxer.audioFormat.mFrameDuration(frameIndex) / 1000
                 If Mid(myDemuxer.mOutFormat, 1, 3) <> "WMA" Then
                     mASKSTOPReload = True
                 End If
@@ -757,12 +746,12 @@ Public Class soundfiles
         _fs = IO.File.OpenRead(FileName)
         Try
             CURRENTBUFFERING = True
-            Dim IAS As Long = 0
+            Dim frameOffset As Long = 0
             Dim lastFrame As Long = 0
             Dim frameNumber As Long = 0
             Dim x As Long
             frameNumber = mStartSample
-            IAS = myDemuxer.audioFormat.mFrameOffsets(mStartSample)
+            frameOffset = myDemuxer.audioFormat.mFrameOffsets(mStartSample)
             If _mEndPlayTime = 0 Then
                 x = myDemuxer.audioFormat.mframeGains.GetLength(0) - 1
                 lastFrame = myDemuxer.audioFormat.mFrameOffsets(x)
@@ -806,22 +795,20 @@ Public Class soundfiles
 
             While frameNumber < x
                 Dim mbuffering(myDemuxer.audioFormat.mFrameLens(frameNumber) - 1) As Byte
-                _fs.Seek(IAS, IO.SeekOrigin.Begin)
+                _fs.Seek(frameOffset, IO.SeekOrigin.Begin)
                 Dim r As Integer = _fs.Read(mbuffering, 0, myDemuxer.audioFormat.mFrameLens(frameNumber))
                 If myDemuxer.mOutFormat = "AAC" Then
                     Dim aacHeader() As Byte = myDemuxer.audioFormat.getAACHeader(myDemuxer.audioFormat.mFrameLens(frameNumber))
                     Array.Copy(aacHeader, 1, buffer, beyond, 7)
                     beyond += 7
                 End If
-                Dim Tslen As Long = r
-                If Tslen < 0 Then Tslen = 0
-                If Tslen > 0 Then
-                    Array.Copy(mbuffering, 0, buffer, beyond, Tslen)
+                If r > 0 Then
+                    Array.Copy(mbuffering, 0, buffer, beyond, r)
                 End If
                 beyond += r
                 lengthloaded = beyond
                 frameNumber += 1
-                IAS = myDemuxer.audioFormat.mFrameOffsets(frameNumber)
+                frameOffset = myDemuxer.audioFormat.mFrameOffsets(frameNumber)
             End While
             _fs.Close()
         Catch ex As Exception
@@ -862,11 +849,11 @@ StartRe:
                 Stream = BassAc3.BASS_AC3_StreamCreateFile(_hGCFile.AddrOfPinnedObject(), 0, lengthloaded, BASSFlag.BASS_SAMPLE_FLOAT)
             ElseIf Mid(myDemuxer.mOutFormat, 1, 3) = "WMA" Then
                 Stream = BassWma.BASS_WMA_StreamCreateFile(FileName, 0, lengthloaded, BASSFlag.BASS_SAMPLE_FLOAT)
-                Dim alevel As Double = alreadyPlayed
+                Dim startSeconds As Double = alreadyPlayed
                 ' BASS is positioned at alreadyPlayed seconds, so the offset is reset to avoid
                 ' adding it twice to the reported time.
                 alreadyPlayed = 0
-                Bass.BASS_ChannelSetPosition(Stream, alevel)
+                Bass.BASS_ChannelSetPosition(Stream, startSeconds)
             Else
                 Stream = Bass.BASS_StreamCreateFile(_hGCFile.AddrOfPinnedObject(), 0, lengthloaded, BASSFlag.BASS_SAMPLE_FLOAT)
             End If
@@ -948,10 +935,10 @@ StartRe:
                     ' The next window begins at the last frame loaded.
                     mStartSample = mEndSample
 
-                    If _mEndPlayTime + 60 > Duration Then
+                    If _mEndPlayTime + SECONDBUFFERING > Duration Then
                         _mEndPlayTime = Duration
                     Else
-                        _mEndPlayTime += 60
+                        _mEndPlayTime += SECONDBUFFERING
                     End If
                     GoTo StartRe
                 End If
