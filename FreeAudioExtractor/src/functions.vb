@@ -29,7 +29,6 @@ Public Module functions
     Private mIniPath As String
 
     Public Delegate Sub StatBtnDelegate(ByVal value As Boolean)
-    Public Delegate Sub DouPdateDelegate()
 
     ''' <summary>
     ''' LAME settings: bitrate and maximum in kbps, channel mode 0 stereo, 1 joint stereo, 2 dual,

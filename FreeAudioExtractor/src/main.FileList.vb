@@ -99,8 +99,7 @@ Partial Public Class main
         ' The flag is written before the page opens, so the page opens on the first launch only.
         If (mvalue <> "True") Then
             EcrireINI("LAUNCH", "VALUE", "True")
-            Dim THEID As Long
-            THEID = ShellExecLaunchFile("http://www.audiotools.example/setup.php?soft=FreeAudioExtractor", "", "")
+            ShellExecLaunchFile("http://www.audiotools.example/setup.php?soft=FreeAudioExtractor", "", "")
         End If
 
         checkUpdate()
@@ -139,8 +138,8 @@ Partial Public Class main
                             End If
                         Next
 
-                        Dim windowMenu As New System.Windows.Forms.ToolStripMenuItem(Mid(myfile, 1, Len(myfile) - 4), mImg, New System.EventHandler(AddressOf windowNewMenu_Click))
-                        LanguageToolStripMenuItem.DropDownItems.Add(windowMenu)
+                        Dim languageMenu As New System.Windows.Forms.ToolStripMenuItem(Mid(myfile, 1, Len(myfile) - 4), mImg, New System.EventHandler(AddressOf languageMenu_Click))
+                        LanguageToolStripMenuItem.DropDownItems.Add(languageMenu)
 
                     End If
                 End If
@@ -151,7 +150,7 @@ Partial Public Class main
         Loop
 
     End Sub
-    Private Sub windowNewMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub languageMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim laquelle As ToolStripMenuItem
         laquelle = sender
         ' The menu text is the file name without ".lng", so it serves directly as the language
@@ -191,7 +190,6 @@ Partial Public Class main
             AddFileToolStripMenuItem.Enabled = value
             ToolStripDraw.Enabled = value
             SaveToolStripMenuItem.Enabled = value
-            AddFileToolStripMenuItem.Enabled = value
             PlayToolStripMenuItem.Enabled = value
             PauseToolStripMenuItem.Enabled = value
             StopToolStripMenuItem1.Enabled = value
@@ -221,8 +219,7 @@ Partial Public Class main
     Public Sub updateProgress()
         Try
             If (Me.InvokeRequired) Then
-                Dim d As New DouPdateDelegate(AddressOf updateProgress)
-                Me.Invoke(d)
+                Me.Invoke(New MethodInvoker(AddressOf updateProgress))
             Else
                 Dim mTempo As soundfiles
                 ' Row i of ListViewFile, fileList(i) and ProgressBars(i) describe the same file;
@@ -275,23 +272,22 @@ Partial Public Class main
             End If
         End If
     End Sub
-    Private Sub UpdatePBZ()
+    Private Sub UpdateProgressBars()
         Try
             If (Me.InvokeRequired) Then
-                Me.Invoke(New MethodInvoker(AddressOf UpdatePBZ))
+                Me.Invoke(New MethodInvoker(AddressOf UpdateProgressBars))
             Else
-                Dim pBCount As Long
-                pBCount = 0
+                Dim barLeft As Long
+                barLeft = 0
                 ' Columns 0 to 3 are summed to find the left edge of column 4, where the bars sit;
                 ' each row's X adds the horizontal scroll.
                 For i = 0 To 3
-                    pBCount = pBCount + ListViewFile.Columns(i).Width
+                    barLeft = barLeft + ListViewFile.Columns(i).Width
                 Next i
                 For i = 0 To ListViewFile.Items.Count - 1
-                    Dim rcItem As New Rectangle
-                    rcItem = ListViewFile.Items(i).Bounds
+                    Dim rcItem As Rectangle = ListViewFile.Items(i).Bounds
                     ' Rows whose top is under 15 pixels are hidden instead of moved.
-                    If (rcItem.Y >= 15) Then ProgressBars(i).SetBounds(rcItem.X + pBCount, rcItem.Y + 2, ListViewFile.Columns(4).Width, rcItem.Height - 4)
+                    If (rcItem.Y >= 15) Then ProgressBars(i).SetBounds(rcItem.X + barLeft, rcItem.Y + 2, ListViewFile.Columns(4).Width, rcItem.Height - 4)
                     ProgressBars(i).Visible = (rcItem.Y >= 15)
                 Next
             End If
@@ -301,8 +297,8 @@ Partial Public Class main
     End Sub
 
     Private Sub changeSizeColumnThread()
-        ' Skips the call when a redraw is already running; UpdatePBZ runs on the UI thread through
-        ' Invoke, so this worker waits for it.
+        ' Skips the call when a redraw is already running; UpdateProgressBars runs on the UI thread
+        ' through Invoke, so this worker waits for it.
         If _redrawThreadActive Then
             Exit Sub
         End If
@@ -310,7 +306,7 @@ Partial Public Class main
         _redrawThreadActive = True
 
 
-        UpdatePBZ()
+        UpdateProgressBars()
 
         _redrawThreadActive = False
     End Sub
@@ -365,8 +361,7 @@ Partial Public Class main
         ReDim Preserve ProgressBars(ListViewItemIndex)
 
         ProgressBars(ListViewItemIndex) = New ProgressBar
-        Dim rcItem As New Rectangle
-        rcItem = pListView.Items(ListViewItemIndex).Bounds
+        Dim rcItem As Rectangle = pListView.Items(ListViewItemIndex).Bounds
 
         ' X is the row start plus all preceding column widths; with widths 200, 60, 60 and 60, a
         ' column 4 bar starts 380 pixels in.
@@ -552,14 +547,12 @@ Partial Public Class main
         changeSizeColumn()
     End Sub
     Public Sub StopPlayAll()
-        StopPlayAll1()
+        StopPlayEachFile()
         ToolStripImage.Visible = False
         ToolStripDescription.Text = ""
         TabDraw.drawMessage("", Panel1.Width)
     End Sub
     Public Sub resetPlayingAll()
-        Dim mMachin As Boolean
-        mMachin = False
         Dim i As Integer
         Dim mTempo As soundfiles
         For i = 0 To ListViewFile.Items.Count - 1
@@ -568,19 +561,19 @@ Partial Public Class main
         Next
     End Sub
     Public Function isPlaying() As Boolean
-        Dim mMachin As Boolean
-        mMachin = False
+        Dim playing As Boolean
+        playing = False
         Dim i As Integer
         Dim mTempo As soundfiles
         For i = 0 To ListViewFile.Items.Count - 1
             mTempo = fileList(i)
             ' Returns True as soon as any file is playing.
-            mMachin = mTempo.isPLaying
-            If (mMachin) Then Exit For
+            playing = mTempo.isPLaying
+            If (playing) Then Exit For
         Next
-        Return (mMachin)
+        Return (playing)
     End Function
-    Public Sub StopPlayAll1()
+    Public Sub StopPlayEachFile()
         Dim i As Integer
         Dim mTempo As soundfiles
 
