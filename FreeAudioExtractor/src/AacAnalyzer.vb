@@ -69,7 +69,6 @@ Public Class AacAnalyzer
     Public Sub getSpecificFromData(ByVal number1 As Integer, ByVal number2 As Integer)
         mMpgVersion = 4
 
-        Dim offset As Integer = 1
         Dim hdr As Long
         Dim temp As Integer = ((number1 And 255) << 8)
         Dim temp2 As Integer = number2 And 255
@@ -93,8 +92,8 @@ Public Class AacAnalyzer
         ' the config value.
         mChannel = 2
 
-        Dim tsed As Double = mSampleRate / 1024 ' so steht audiosamples
-        mDuration = mTotalAudioSamples / tsed
+        Dim framesPerSecond As Double = mSampleRate / 1024 ' so steht audiosamples
+        mDuration = mTotalAudioSamples / framesPerSecond
 
     End Sub
 
@@ -107,7 +106,6 @@ Public Class AacAnalyzer
             Throw New Exception("No ADTS Header")
         End If
         Dim length As Long = ((Header(3) And &H3) << 11) Or (Header(4) << 3) Or (Header(5) >> 5)
-        Dim v2 As Long = Header(1) And &H8         '(h[1] & 0x08)         #mpeg-2 flah
 
         _aacProfile = ((Header(2) And &HC0) >> 6) ' 2 bits Profile
         _sampleRateIndex = ((Header(2) And &H3C) >> 2)     ' 4 bits Sample Rate Index
@@ -203,30 +201,28 @@ ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
             mGain = 0
         Else
 
-            Dim valrel As Integer
-            Dim valabs As Integer
+            Dim gainLayout As Integer
 
             ' The upper bound equals Length, so the signed copy has one spare element.
-            Dim SaMp(xbData.Length) As SByte 'signed array
+            Dim signedData(xbData.Length) As SByte 'signed array
             For u As Integer = 0 To xbData.Length - 1
-                If xbData(u) > &H7F Then SaMp(u) = Convert.ToSByte(xbData(u) - 256) Else SaMp(u) = Convert.ToSByte(xbData(u))
+                If xbData(u) > &H7F Then signedData(u) = Convert.ToSByte(xbData(u) - 256) Else signedData(u) = Convert.ToSByte(xbData(u))
             Next
 
             ' The top three bits of the first byte select the gain layout.
-            valrel = (224 And SaMp(0)) >> 5 'BitWiseTest 11100000
-            mFrameGains(mCurrentSample) = valabs
+            gainLayout = (224 And signedData(0)) >> 5 'BitWiseTest 11100000
 
-            Select Case valrel
+            Select Case gainLayout
                 Case 0 ' On ne fait pas varier le niveau ==> gain 100% 
                     ' bits /uint64 codés 7-12
 
-                    mGain = (1 And SaMp(0)) << 7 Or (&HFE And SaMp(1)) >> 1
+                    mGain = (1 And signedData(0)) << 7 Or (&HFE And signedData(1)) >> 1
 
                 Case 1 ' On fait varier le niveau
                     ' bits /uint64 codés 13-20 20-22 23-25 26-28 29-31 32-34 35-41
 
                     ' mode
-                    Dim mode As Integer = (&H60 And SaMp(1)) >> 5 'BitWiseTest 01100000
+                    Dim mode As Integer = (&H60 And signedData(1)) >> 5 'BitWiseTest 01100000
 
                     ' composante normale: the offsets added below already count every bit from
                     ' the start of the frame, so the count starts at 0.
@@ -237,15 +233,15 @@ ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
                     Dim unaryoffset As Integer
 
                     If mode = 2 Then
-                        gainitem = (15 And SaMp(1)) ' bitwsieTest 00001111
-                        unaryoffset = (&HFE And SaMp(1)) >> 1
-                        unaryoffset = (&H1 And SaMp(2)) << 1 Or (&H80 And SaMp(3)) >> 7
+                        gainitem = (15 And signedData(1)) ' bitwsieTest 00001111
+                        unaryoffset = (&HFE And signedData(1)) >> 1
+                        unaryoffset = (&H1 And signedData(2)) << 1 Or (&H80 And signedData(3)) >> 7
                         bits += 25
 
                     Else
-                        gainitem = (15 And SaMp(1)) << 2 Or (&HC0 And SaMp(2)) >> 6 'bitwsieTest 00001111 11000000
+                        gainitem = (15 And signedData(1)) << 2 Or (&HC0 And signedData(2)) >> 6 'bitwsieTest 00001111 11000000
                         unaryoffset = -1
-                        unaryoffset = (&H18 And SaMp(2)) >> 3 'bitwsieTest 00011000
+                        unaryoffset = (&H18 And signedData(2)) >> 3 'bitwsieTest 00011000
                         bits += 21
 
                     End If
@@ -268,25 +264,25 @@ ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
                     End If
 
                     ' Collects 8 bits MSB first, starting at bit offset bits.
-                    Dim mx As Integer = 0
+                    Dim gainBits As Integer = 0
                     For y As Integer = 0 To 7
 
-                        Dim bitpp As Double = (y + bits) / 8
+                        Dim bytePosition As Double = (y + bits) / 8
 
                         ' Integer conversion rounds, so subtracting 0.49 gives the floor: 25 / 8 =
                         ' 3.125 becomes 2.635, rounded to 3.
-                        Dim q As Integer = bitpp - 0.49
-                        Dim re As Integer = (y + bits) Mod 8
-                        Dim bitqd As Integer = 7 - re
-                        Dim testbits As Integer = ((1 << bitqd) And SaMp(q)) >> bitqd << (7 - y)
-                        mx += testbits
+                        Dim byteIndex As Integer = bytePosition - 0.49
+                        Dim bitInByte As Integer = (y + bits) Mod 8
+                        Dim bitShift As Integer = 7 - bitInByte
+                        Dim testbits As Integer = ((1 << bitShift) And signedData(byteIndex)) >> bitShift << (7 - y)
+                        gainBits += testbits
 
                     Next
-                    mGain = mx
+                    mGain = gainBits
 
             End Select
 
-            ReDim SaMp(0)
+            ReDim signedData(0)
 
         End If
 
@@ -304,9 +300,9 @@ ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
         ' average: 43.07 * 372 = 16021, then * 8 / 1024 = 125.
         If mCurrentSample > 1 Then
             Dim ns As Double = mSampleRate / 1024
-            Dim xz As Double = mTotalStreamSize / mCurrentSample
-            Dim vaiz As Long = ns * xz
-            mBitRate = vaiz * 8 / 1024
+            Dim bytesPerFrame As Double = mTotalStreamSize / mCurrentSample
+            Dim bytesPerSecond As Long = ns * bytesPerFrame
+            mBitRate = bytesPerSecond * 8 / 1024
         End If
 
         mCurrentSample += 1

@@ -136,11 +136,9 @@ Public Class Ac3Analyzer
             End Select
 
             Dim frmsizecod As Long = (xbData(4) And 63)
-            mBitRate = tabBitRate(CInt(frmsizecod))
+            mBitRate = tabBitRate(frmsizecod)
 
-            Dim l As Long = tableauFrame(frmsizecod, fscod) * 2
-
-            Return l
+            Return tableauFrame(frmsizecod, fscod) * 2
 
         Catch ex As Exception
             ' fscod 3 or frmsizecod above 37 index past the tables and land here.
@@ -157,15 +155,15 @@ Public Class Ac3Analyzer
         Try
 
             ' Equal to frames * 1536 / rate seconds; 1000 frames at 48000 Hz give 32000.
-            Dim mTotalTime As Long = mTotalAudioSamples * 6144
-            Dim msec As Double = mSampleRate * 2 * 2
-            Dim rms As Double = mTotalTime / msec
-            mDuration = rms * 1000
+            Dim totalBytes As Long = mTotalAudioSamples * 6144
+            Dim bytesPerSecond As Double = mSampleRate * 2 * 2
+            Dim seconds As Double = totalBytes / bytesPerSecond
+            mDuration = seconds * 1000
 
             p_bit = 0
 
             Dim syncword As Integer = 0
-            Dim surmixlev As Integer = cmixlev = dsurmod = compr = 0
+            Dim surmixlev As Integer = 0
 
             ' Each read advances p_bit, so these must stay in header order.
             syncword = getbits(16, xbData)

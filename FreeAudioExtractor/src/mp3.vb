@@ -75,11 +75,11 @@ Public Class mp3
         If mMpgVersion = 1 Then
             If xbData(1) = 253 Then
                 mProfile = "MP2"
-                mBitRate = BITRATES_MPEG1_L2((((xbData(2) - 256) And &HF0) >> 4))
+                mBitRate = BITRATES_MPEG1_L2(BitrateIndex)
                 mSampleRate = SAMPLERATES_MPEG1_L2((((xbData(2) - 256) And &HC) >> 2))
             Else
                 mProfile = "MP3"
-                mBitRate = BITRATES_MPEG1_L3((((xbData(2) - 256) And &HF0) >> 4))
+                mBitRate = BITRATES_MPEG1_L3(BitrateIndex)
                 mSampleRate = SAMPLERATES_MPEG1_L3((((xbData(2) - 256) And &HC) >> 2))
             End If
         Else
@@ -88,7 +88,7 @@ Public Class mp3
             Else
                 mProfile = "MP3"
             End If
-            mBitRate = BITRATES_MPEG2_L3((((xbData(2) - 256) And &HF0) >> 4))
+            mBitRate = BITRATES_MPEG2_L3(BitrateIndex)
             mSampleRate = SAMPLERATES_MPEG2_L3((((xbData(2) - 256) And &HC) >> 2))
         End If
         ' Shift binds tighter than And, so this is 4 minus bits 1-2 of byte 1. For 251 the field
@@ -104,20 +104,20 @@ Public Class mp3
                 mFrameBytes = 12
             End If
             If mMpegLayer = 2 Then
-                mFrameBytes = 720 / 5
+                mFrameBytes = 144
             End If
             If mMpegLayer = 3 Then
-                mFrameBytes = 1440 / 10
+                mFrameBytes = 144
             End If
         Else
             If mMpegLayer = 1 Then
                 mFrameBytes = 12
             End If
             If mMpegLayer = 2 Then
-                mFrameBytes = 1440 / 10
+                mFrameBytes = 144
             End If
             If mMpegLayer = 3 Then
-                mFrameBytes = 1440 / 20
+                mFrameBytes = 72
             End If
         End If
         mPadding = (xbData(2) And &H2) >> 1
@@ -154,11 +154,11 @@ Public Class mp3
                 If mMpgVersion = 1 Then
                     If xbData(1) = 253 Then
                         mProfile = "MP2"
-                        mBitRate = BITRATES_MPEG1_L2((((xbData(2) - 256) And &HF0) >> 4))
+                        mBitRate = BITRATES_MPEG1_L2(BitrateIndex)
                         mSampleRate = SAMPLERATES_MPEG1_L2((((xbData(2) - 256) And &HC) >> 2))
                     Else
                         mProfile = "MP3"
-                        mBitRate = BITRATES_MPEG1_L3((((xbData(2) - 256) And &HF0) >> 4))
+                        mBitRate = BITRATES_MPEG1_L3(BitrateIndex)
                         mSampleRate = SAMPLERATES_MPEG1_L3((((xbData(2) - 256) And &HC) >> 2))
                     End If
                 Else
@@ -167,7 +167,7 @@ Public Class mp3
                     Else
                         mProfile = "MP3"
                     End If
-                    mBitRate = BITRATES_MPEG2_L3((((xbData(2) - 256) And &HF0) >> 4))
+                    mBitRate = BITRATES_MPEG2_L3(BitrateIndex)
                     mSampleRate = SAMPLERATES_MPEG2_L3((((xbData(2) - 256) And &HC) >> 2))
                 End If
                 mMpegLayer = 3 - (xbData(1) >> 1 And &H3) + 1

@@ -76,9 +76,9 @@ Public Class wav
             mTotalAudioSamples = mTotalStreamSize / 32768
             mFrameBytes = FrameSize * 2
             ' 10 s at 44100 Hz 16-bit stereo is 1764000 bytes, giving 500 frames.
-            Dim tf As Long = mTotalStreamSize / mFrameBytes
+            Dim frameCount As Long = mTotalStreamSize / mFrameBytes
             mDuration = mTotalStreamSize / (CLng(mSampleRate) * mChannel * mBitsPerSample / 8)
-            setTotalFrames(tf)
+            setTotalFrames(frameCount)
             ' Reset so AnalyzeFrame totals only the bytes it is given.
             mTotalStreamSize = 0
         Else
@@ -88,7 +88,6 @@ Public Class wav
     '--------------------------------------------------------------------------------------------------------------------------------
     Public Function AnalyzeFrame(ByVal xbData() As Byte, ByVal nLength As Long, ByVal inCurrentPosition As Long) As Boolean
         Try
-            Dim NoFrame As Boolean = False
             mTotalStreamSize += nLength
             mFrameOffsets(mCurrentSample) = inCurrentPosition
             mFrameLens(mCurrentSample) = nLength
@@ -101,19 +100,19 @@ Public Class wav
             mFrameDuration(mCurrentSample) = dbTotalStreamSize * 1000
             mCurrentSample += 1
             mGain = 0
-            Dim myChannel As Integer
-            Dim xbData2 As Integer
+            Dim i As Integer
+            Dim sample As Integer
             Dim myGain As Integer = 0
             ' Starts at index 1, the high byte of the first little-endian 16-bit sample. Stepping
             ' 8 bytes for stereo checks only the left high byte of every second stereo frame, so
             ' the peak is 0-128.
-            For myChannel = 1 To xbData.Length - 1 - 1 Step 4 * mChannel
-                If xbData(myChannel) > 127 Then
-                    xbData2 = Convert.ToSByte(xbData(myChannel) - 256)
+            For i = 1 To xbData.Length - 1 - 1 Step 4 * mChannel
+                If xbData(i) > 127 Then
+                    sample = Convert.ToSByte(xbData(i) - 256)
                 Else
-                    xbData2 = Convert.ToSByte(xbData(myChannel))
+                    sample = Convert.ToSByte(xbData(i))
                 End If
-                myGain = Math.Abs(xbData2)
+                myGain = Math.Abs(sample)
                 If myGain > mGain Then
                     mGain = myGain
                 End If
