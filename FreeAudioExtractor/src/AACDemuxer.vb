@@ -67,17 +67,17 @@ Public Class AACDemuxer
         Dim header(7) As Byte
 
         Try
-            Dim pos As Long
+            Dim frameSize As Long
             mTotalAudioSamples = 0
             If audioFormat Is Nothing Then Throw New Exception("audioFormat not initialized")
             Do While (fs.Position < fs.Length)
                 mTotalAudioSamples = mTotalAudioSamples + 1
                 header = reader.ReadBytes(8)
-                pos = audioFormat.getSpecificFrameSizeFromAAC(header)
-                If pos <= 0 Then Throw New Exception("incorrect frame size")
+                frameSize = audioFormat.getSpecificFrameSizeFromAAC(header)
+                If frameSize <= 0 Then Throw New Exception("incorrect frame size")
                 ' The 8 header bytes are already consumed. With a 371-byte frame, this skips 363
                 ' bytes to land on the next header.
-                fs.Seek(pos - 8, SeekOrigin.Current)
+                fs.Seek(frameSize - 8, SeekOrigin.Current)
             Loop
             mTotalAudioSamples = mTotalAudioSamples + 2
             reader.Close()
@@ -101,23 +101,21 @@ Public Class AACDemuxer
 
         Try
 
-            Dim pos As Long
+            Dim frameSize As Long
             If audioFormat Is Nothing Then Throw New Exception("audioFormat not initialized")
-            Dim I As Integer = 0
 
             Do While (fs.Position < fs.Length)
-                I = I + 1
                 ' A tail of 16 bytes or fewer is never analysed.
                 If fs.Position + 16 >= fs.Length Then Exit Do
                 header = reader.ReadBytes(7)
-                pos = audioFormat.getSpecificFrameSizeFromAAC(header)
-                If pos <= 0 Then Throw New Exception("incorrect frame size")
+                frameSize = audioFormat.getSpecificFrameSizeFromAAC(header)
+                If frameSize <= 0 Then Throw New Exception("incorrect frame size")
 
                 ' The frame size includes the 7-byte header. For a 371-byte frame the payload is
                 ' 364 bytes, and the offset passed is where that payload starts.
-                Dim buff(pos - 7) As Byte
-                buff = reader.ReadBytes(pos - 7)
-                If pos - 7 > 3 Then audioFormat.AnalyzeFrame(buff, pos - 7, fs.Position - (pos - 7))
+                Dim buff(frameSize - 7) As Byte
+                buff = reader.ReadBytes(frameSize - 7)
+                If frameSize - 7 > 3 Then audioFormat.AnalyzeFrame(buff, frameSize - 7, fs.Position - (frameSize - 7))
                 ' Cancellation is checked once per frame and makes scanRaw return False.
                 If cancelAdder Then Throw New Exception("cancelled")
             Loop

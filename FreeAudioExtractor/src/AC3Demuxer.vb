@@ -55,11 +55,10 @@ Public Class AC3Demuxer
             If header(0) = &HB And header(1) = &H77 Then
                 audioFormat = New Ac3Analyzer
 
-                Dim frowe
-                frowe = audioFormat.getFrameSize(header)
+                Dim frameSize As Long = audioFormat.getFrameSize(header)
                 ' This assumes every frame has the first frame's size, so 1,536,000 bytes at 1536
                 ' bytes per frame gives 1000. The quotient is rounded to a whole count.
-                mTotalAudioSamples = fs.Length / frowe
+                mTotalAudioSamples = fs.Length / frameSize
                 audioFormat.setTotalFrames(mTotalAudioSamples)
 
                 HASAudio = True

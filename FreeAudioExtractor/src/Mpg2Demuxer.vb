@@ -65,12 +65,12 @@ Public Class Mpg2Demuxer
         Dim reader As New IO.BinaryReader(inFile)
         Dim buffer() As Byte
         Dim bufferlen As Long = 0
-        Dim PacksPerRead As Long = 2048
-        Dim NumberofReads As Long = 2500
+        Dim PackSize As Long = 2048
+        Dim PacksPerRead As Long = 2500
         Dim ClusterSize As Long = 0
         Dim ShortData As Long = 0
         ' 2048 × 2500 = 5,120,000 bytes per read, taken as 2500 packs of 2048 bytes each.
-        bufferlen = PacksPerRead * NumberofReads
+        bufferlen = PackSize * PacksPerRead
         Try
             ReDim buffer(bufferlen)
             Dim TotalPacks As Long = 0
@@ -81,16 +81,16 @@ Public Class Mpg2Demuxer
                     Exit Do
                 End If
                 buffer = reader.ReadBytes(bufferlen)
-                ClusterSize = ClusterSize + ShortData * PacksPerRead / 1024
-                For i As Integer = 0 To NumberofReads - 1
+                ClusterSize = ClusterSize + ShortData * PackSize / 1024
+                For i As Integer = 0 To PacksPerRead - 1
                     TotalPacks = TotalPacks + 1
                     Dim bytes As Byte() = New Byte(3) {}
                     ' Bytes 14-17 of each pack are read big-endian as a code and compared with
                     ' &H1BD and &H1C0.
-                    bytes(0) = buffer(14 + i * 2048)
-                    bytes(1) = buffer(15 + i * 2048)
-                    bytes(2) = buffer(16 + i * 2048)
-                    bytes(3) = buffer(17 + i * 2048)
+                    bytes(0) = buffer(14 + i * PackSize)
+                    bytes(1) = buffer(15 + i * PackSize)
+                    bytes(2) = buffer(16 + i * PackSize)
+                    bytes(3) = buffer(17 + i * PackSize)
                     If BitConverter.IsLittleEndian Then
                         Array.Reverse(bytes)
                     End If
@@ -100,7 +100,7 @@ Public Class Mpg2Demuxer
                         ' Byte 28 of the pack is the track id of MPEG audio; AC3's follows the PES
                         ' header, whose length is byte 22. Only &HFF and &H80 to &H8A register a
                         ' track.
-                        Dim streamID As Integer = buffer(If(headercode = AUDIOCODEAC3, 23 + buffer(22 + i * 2048), 28) + i * 2048)
+                        Dim streamID As Integer = buffer(If(headercode = AUDIOCODEAC3, 23 + buffer(22 + i * PackSize), 28) + i * PackSize)
                         If streamID = &HFF Then
                             mpeg2Stream = True
                             addCode(headercode, streamID)
@@ -144,16 +144,16 @@ Public Class Mpg2Demuxer
             IO.Directory.CreateDirectory(tempFile)
         End If
         tempFile = tempFile + Guid.NewGuid.ToString
-        Dim MPEGHEADERSIZE As Long = 0
+        Dim packHeaderSize As Long = 0
         ' Bytes skipped at the start of each matching pack: AC3's are set again for each pack from
         ' its header, MPEG audio skips 29 and copies 2019. Any other format gets no extension and
         ' skips 0.
         If Langs(selection).AudioFormat = AUDIOCODEAC3 Then
             tempFile = tempFile + ".ac3"
-            MPEGHEADERSIZE = 36
+            packHeaderSize = 36
         ElseIf Langs(selection).AudioFormat = AUDIOCODEMPEG Then
             tempFile = tempFile + ".mp2"
-            MPEGHEADERSIZE = 29
+            packHeaderSize = 29
         End If
         Dim outFile As IO.FileStream = Nothing
         Dim writer2 As IO.BinaryWriter = Nothing
@@ -164,53 +164,53 @@ Public Class Mpg2Demuxer
         reader = New IO.BinaryReader(inFile)
         Dim buffer() As Byte
         Dim bufferlen As Long = 0
-        Dim PacksPerRead As Long = 2048
-        Dim NumberofReads As Long = 2500
+        Dim PackSize As Long = 2048
+        Dim PacksPerRead As Long = 2500
         Dim ClusterSize As Long = 0
         Dim ShortData As Long = 0
-        bufferlen = PacksPerRead * NumberofReads
+        bufferlen = PackSize * PacksPerRead
         Try
             ReDim buffer(bufferlen)
             Dim TotalPacks As Long = 0
             Dim TotalBytesWritten As Long = 0
-            Do While inFile.Position < inFile.Length And NumberofReads > 0
+            Do While inFile.Position < inFile.Length And PacksPerRead > 0
                 ' Near the end only whole packs are read. For example, 5000 bytes left gives
                 ' 5000/2048 - 0.5 = 1.94, which rounds to 2 packs (4096 bytes). When this reaches
                 ' 0 the loop ends and the tail is left unread.
                 If inFile.Position + bufferlen > inFile.Length Then
-                    Dim ShortBUFFER As Double = ((inFile.Length - inFile.Position) / PacksPerRead) - 0.5
-                    NumberofReads = Math.Round(ShortBUFFER, MidpointRounding.AwayFromZero)
-                    bufferlen = PacksPerRead * NumberofReads
+                    Dim ShortBUFFER As Double = ((inFile.Length - inFile.Position) / PackSize) - 0.5
+                    PacksPerRead = Math.Round(ShortBUFFER, MidpointRounding.AwayFromZero)
+                    bufferlen = PackSize * PacksPerRead
                     buffer = reader.ReadBytes(bufferlen)
                 Else
-                    NumberofReads = 2500
-                    bufferlen = PacksPerRead * NumberofReads
+                    PacksPerRead = 2500
+                    bufferlen = PackSize * PacksPerRead
                     buffer = reader.ReadBytes(bufferlen)
                 End If
-                For i As Integer = 0 To NumberofReads - 1
+                For i As Integer = 0 To PacksPerRead - 1
 
                     TotalPacks = TotalPacks + 1
                     Dim bytes As Byte() = New Byte(3) {}
-                    bytes(0) = buffer(14 + i * 2048)
-                    bytes(1) = buffer(15 + i * 2048)
-                    bytes(2) = buffer(16 + i * 2048)
-                    bytes(3) = buffer(17 + i * 2048)
+                    bytes(0) = buffer(14 + i * PackSize)
+                    bytes(1) = buffer(15 + i * PackSize)
+                    bytes(2) = buffer(16 + i * PackSize)
+                    bytes(3) = buffer(17 + i * PackSize)
                     If BitConverter.IsLittleEndian Then
                         Array.Reverse(bytes)
                     End If
                     Dim headercode As Integer = BitConverter.ToInt32(bytes, 0)
                     If headercode = Langs(selection).AudioFormat Then
-                        Dim streamID As Integer = buffer(If(headercode = AUDIOCODEAC3, 23 + buffer(22 + i * 2048), 28) + i * 2048)
+                        Dim streamID As Integer = buffer(If(headercode = AUDIOCODEAC3, 23 + buffer(22 + i * PackSize), 28) + i * PackSize)
                         ' AC3 starts after the track id, its frame count and its 2-byte offset.
-                        If headercode = AUDIOCODEAC3 Then MPEGHEADERSIZE = 27 + buffer(22 + i * 2048)
+                        If headercode = AUDIOCODEAC3 Then packHeaderSize = 27 + buffer(22 + i * PackSize)
                         ' Packs with stream id 30 are copied as well. After the first one, every
                         ' later pack skips 32 bytes.
                         If streamID = Langs(selection).TrackNumber Or streamID = 30 Then
 
-                            TotalBytesWritten = TotalBytesWritten + (2048 - MPEGHEADERSIZE)
-                            writer2.Write(buffer, i * 2048 + MPEGHEADERSIZE, 2048 - MPEGHEADERSIZE)
+                            TotalBytesWritten = TotalBytesWritten + (PackSize - packHeaderSize)
+                            writer2.Write(buffer, i * PackSize + packHeaderSize, PackSize - packHeaderSize)
                             If streamID = 30 Then
-                                MPEGHEADERSIZE = 32
+                                packHeaderSize = 32
                             End If
                         End If
                     End If

@@ -32,8 +32,8 @@ Public Class WavDemuxer
             ' Reversing makes the four tag bytes compare as a big-endian constant, here the RIFF
             ' chunk id.
             If BitConverter.IsLittleEndian Then Array.Reverse(bytes)
-            Dim tempstr = BitConverter.ToInt32(bytes, 0)
-            If tempstr = &H52494646 Then
+            Dim chunkId = BitConverter.ToInt32(bytes, 0)
+            If chunkId = &H52494646 Then
                 bytes = reader.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(bytes)
                 Dim SizeofRiff = BitConverter.ToInt32(bytes, 0)
@@ -41,17 +41,17 @@ Public Class WavDemuxer
                 HASAudio = False
                 bytes = reader.ReadBytes(4)
                 If BitConverter.IsLittleEndian Then Array.Reverse(bytes)
-                tempstr = BitConverter.ToInt32(bytes, 0)
-                If tempstr = &H57415645 Then
+                chunkId = BitConverter.ToInt32(bytes, 0)
+                If chunkId = &H57415645 Then
                     HASAudio = True
                     ' analyzeHeader counts its offsets from byte 5 and reads up to the end of
                     ' the 44-byte canonical header.
                     inFile.Seek(5, IO.SeekOrigin.Begin)
                     Dim headerLen As Integer = 39
-                    Dim headerO(headerLen) As Byte
-                    headerO = reader.ReadBytes(headerLen)
+                    Dim header(headerLen) As Byte
+                    header = reader.ReadBytes(headerLen)
                     audioFormat = New wav
-                    HASAudio = audioFormat.analyzeHeader(headerO, headerLen, inFile.Length)
+                    HASAudio = audioFormat.analyzeHeader(header, headerLen, inFile.Length)
                 End If
                 reader.Close()
                 inFile.Close()

@@ -55,12 +55,12 @@ Public Class WmvDemuxer
         Try
             For i As Integer = 0 To myWMV.sampleCount - 1
                 Dim gain As Long
-                Dim cSize As Long
+                Dim duration As Long
                 Dim ptime As Long
                 myWMV.getGain(i, gain)
-                myWMV.getDurationSample(i, cSize)
+                myWMV.getDurationSample(i, duration)
                 myWMV.getPosiTime(i, ptime)
-                audioFormat.AnalyzeFrame(gain, cSize, ptime, i)
+                audioFormat.AnalyzeFrame(gain, duration, ptime, i)
                 If cancelAdder = True Then
                     Throw New Exception("cancelled")
                 End If

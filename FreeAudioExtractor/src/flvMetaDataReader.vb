@@ -81,8 +81,7 @@ Public Class flvMetaDataReader
 
         End Try
 
-        Dim flvinfo As flvMetaInfo = New flvMetaInfo(hasMetadata, duration, CanSeek, Framerate, videoDataRate, AudioDataRate, Filesize, CreationDate)
-        Return flvinfo
+        Return New flvMetaInfo(hasMetadata, duration, CanSeek, Framerate, videoDataRate, AudioDataRate, Filesize, CreationDate)
 
     End Function
 

@@ -154,7 +154,7 @@ Public Class MKVDemuxer
         mOutFormat = Format
         '******************************************************************
         If audioFormat Is Nothing = False Then
-            Dim sampleDuration, sampleCount, sampleSize, sampleDelta, subtitleSize As Long
+            Dim sampleDuration, sampleCount, sampleSize, sampleDelta, dataSize As Long
             Dim from As Long = 0
 
             myMKV.getDuration(sampleDuration)
@@ -175,18 +175,18 @@ Public Class MKVDemuxer
 
 
             For i As Integer = 0 To sampleCount - 1
-                myMKV.getSampleInfo(i, sampleSize, sampleDelta, subtitleSize, from)
+                myMKV.getSampleInfo(i, sampleSize, sampleDelta, dataSize, from)
                 ' Skips samples whose offset or length falls outside the file; the
                 ' Integer.MaxValue bound is needed because ReadBytes takes an Int32 count.
-                If from < 0 OrElse subtitleSize < 0 OrElse subtitleSize > Integer.MaxValue OrElse from > stream.Length OrElse subtitleSize > stream.Length - from Then
+                If from < 0 OrElse dataSize < 0 OrElse dataSize > Integer.MaxValue OrElse from > stream.Length OrElse dataSize > stream.Length - from Then
                     Continue For
                 End If
                 Dim frame() As Byte
                 stream.Seek(from, IO.SeekOrigin.Begin)
-                frame = reader.ReadBytes(subtitleSize)
+                frame = reader.ReadBytes(dataSize)
                 ' ReadBytes can return fewer bytes at end of file, so the later bounds use the
                 ' real length.
-                subtitleSize = frame.Length
+                dataSize = frame.Length
 
                 'For Audio frames (this method only parses one frame at a time) - Video frames are skipped.
 
@@ -223,7 +223,7 @@ Public Class MKVDemuxer
                             Do
                                 ' All five headers must fit inside this sample; otherwise the
                                 ' search stops at the current candidate.
-                                If (ValTotalProcess + ValFrameLengths + 12) > subtitleSize Then
+                                If (ValTotalProcess + ValFrameLengths + 12) > dataSize Then
                                     GoTo SkipProcess
                                 End If
                                 Array.Copy(frame, ValTotalProcess + ValFrameLengths, ValGatheredFrame, 0, 12)
@@ -247,13 +247,13 @@ SkipProcess:
                         _bitReporter = ValProcessCount
                     End If
 
-                    If _bitReporter > subtitleSize Then
+                    If _bitReporter > dataSize Then
                         _bitReporter = 0
                     End If
 
 
                     'For Audio frames (this method only parses one frame to the other) - Video frames are skipped.
-                    Do While (lag + _bitReporter) < subtitleSize
+                    Do While (lag + _bitReporter) < dataSize
                         'NOTE: The value is how far into the file, NOT how many bytes to be read!
                         'This allows file positions to be found quickly!
                         '//Deal with Audio
@@ -266,7 +266,7 @@ SkipProcess:
                         ' to 11.
                         If HeaderInProgress Then
                             HeaderInProgress = False
-                            If HeaderLeft > subtitleSize Then
+                            If HeaderLeft > dataSize Then
                                 _bitReporter = 0
                                 Continue For
                             End If
@@ -277,17 +277,17 @@ SkipProcess:
                             ' from the previous sample.
                             _bitReporter = ValFrameLength - (12 - HeaderLeft)
 
-                            If _bitReporter >= 0 AndAlso (lag + _bitReporter + 12) <= subtitleSize Then
+                            If _bitReporter >= 0 AndAlso (lag + _bitReporter + 12) <= dataSize Then
 
                                 Array.Copy(frame, lag + _bitReporter, gatheredFrame, 0, 12)
                             Else
                                 _bitReporter = 0
                             End If
                         Else
-                            If (lag + _bitReporter + 12) > subtitleSize Then
+                            If (lag + _bitReporter + 12) > dataSize Then
                                 HeaderInProgress = True
-                                HeaderLeft = 12 - ((subtitleSize) - (lag + _bitReporter))
-                                Array.Copy(frame, lag + _bitReporter, HeaderTransFrame, 0, (subtitleSize) - (lag + _bitReporter))
+                                HeaderLeft = 12 - ((dataSize) - (lag + _bitReporter))
+                                Array.Copy(frame, lag + _bitReporter, HeaderTransFrame, 0, (dataSize) - (lag + _bitReporter))
                                 'reporter should be 0 for next sample
                                 _bitReporter = 0
                                 GoTo jump
@@ -301,8 +301,8 @@ SkipProcess:
                                 ' can have here, since the search starts on a byte that is not
                                 ' 255. The rest of the sample is then skipped, as when the next
                                 ' header lies too close to its end.
-                                lag = FindLag(frame, subtitleSize, lag + _bitReporter) - _bitReporter
-                                If (lag + _bitReporter) = 0 OrElse (lag + _bitReporter + 12) > subtitleSize Then
+                                lag = FindLag(frame, dataSize, lag + _bitReporter) - _bitReporter
+                                If (lag + _bitReporter) = 0 OrElse (lag + _bitReporter + 12) > dataSize Then
                                     Continue For
                                 Else
                                     Array.Copy(frame, lag + _bitReporter, gatheredFrame, 0, 12)
@@ -310,7 +310,7 @@ SkipProcess:
                             End If
                         End If
 
-                        If (lag + _bitReporter + 1) >= subtitleSize Then
+                        If (lag + _bitReporter + 1) >= dataSize Then
                             _bitReporter = 0
                             Continue For
                         End If
@@ -334,12 +334,12 @@ SkipProcess:
                             lag += ValFrameLength
                         End If
 
-                        If (lag + _bitReporter) < subtitleSize Then
+                        If (lag + _bitReporter) < dataSize Then
 
                         Else
                             ' Carries the overshoot into the next sample: with a 1000-byte sample
                             ' and the next header at 1100, the next sample starts at offset 100.
-                            _bitReporter = (lag + _bitReporter) - subtitleSize
+                            _bitReporter = (lag + _bitReporter) - dataSize
                             GoTo jump
                         End If
 
@@ -349,13 +349,13 @@ jump:
 
                     ' Called once per sample with the last header gathered, the sample length and
                     ' its file offset.
-                    audioFormat.AnalyzeFrame(gatheredFrame, subtitleSize, from)
+                    audioFormat.AnalyzeFrame(gatheredFrame, dataSize, from)
 
                 ElseIf Format = "AAC" Then
-                    audioFormat.AnalyzeFrame(frame, subtitleSize, from)
+                    audioFormat.AnalyzeFrame(frame, dataSize, from)
                 ElseIf Format = "AC3" Then
                     audioFormat.getFrameSize(frame)
-                    audioFormat.AnalyzeFrame(frame, subtitleSize, from)
+                    audioFormat.AnalyzeFrame(frame, dataSize, from)
                 End If
             Next
             reader.Close()
@@ -373,14 +373,14 @@ jump:
     ''' the array and paddedLength. A result of 0 also means no match.
     ''' </summary>
     Private Function FindLag(ByRef xbdata() As Byte, ByVal paddedLength As Long, ByVal start As Long) As Long
-        Dim abc As Long = 0
+        Dim index As Long = 0
         For o As Integer = start To Math.Min(paddedLength, xbdata.Length) - 2
             If (xbdata(0 + o) = 255 AndAlso (xbdata(1 + o) = 250 Or xbdata(1 + o) = 251 Or xbdata(1 + o) = 253 Or xbdata(1 + o) = 242 Or xbdata(1 + o) = 243 Or xbdata(1 + o) = 245)) Then
-                abc = o
+                index = o
                 Exit For
             End If
         Next
-        Return abc
+        Return index
     End Function
 
 End Class
