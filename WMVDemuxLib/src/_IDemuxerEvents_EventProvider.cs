@@ -28,7 +28,7 @@ namespace WMVDemuxLib
             // interface to connect to.
             System.Guid tmp = new System.Guid(new byte[] {0x7f,0x0d,0xe3,0x2a,0x9f,0xd3,0x86,0x44,0xa0,0x2f,0x89,0x82,0x8b,0xe0,0x9f,0xe1});
             m_ConnectionPointContainer.FindConnectionPoint(ref tmp, out pCP);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pCP;
+            m_ConnectionPoint = pCP;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
     
