@@ -39,11 +39,10 @@ Public Class Mp3Demuxer
         Dim stepper As Long = 0
         Dim stream As System.IO.FileStream
         Dim reader As IO.BinaryReader
-        stream = Nothing '//It's good practice to always return a value 
         stream = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         reader = New IO.BinaryReader(stream)
         Dim Buff(3) As Byte
-        Dim q As Long = 0
+        Dim retries As Long = 0
 
         Try
             Dim proper As Boolean = False
@@ -67,8 +66,8 @@ loc00:
                     Dim sampleFrameLength As Long = 0
                     Dim sampleHeaderSize As Long = 0
                     Dim aud As New mp3
-                    Dim is_it As Boolean = aud.getFrameLen(_frame, sampleFrameLength, sampleHeaderSize)
-                    If is_it = False Then
+                    Dim isHeader As Boolean = aud.getFrameLen(_frame, sampleFrameLength, sampleHeaderSize)
+                    If isHeader = False Then
                         stepper = stepper + 1
                         GoTo loc00
                     End If
@@ -88,8 +87,8 @@ loc00:
                 reader.Close()
                 Return True
             Else
-                If (q < 20) Then
-                    q = q + 1
+                If (retries < 20) Then
+                    retries = retries + 1
                     stepper = stepper + 1
                     GoTo loc00
                 End If
@@ -113,15 +112,13 @@ loc00:
         If Mid$(input, input.Length - 2, 3).ToLower <> "mp3" And Mid$(input, input.Length - 2, 3).ToLower <> "mp2" Then
             Return
         End If
-        Dim stepper2 As Long = 0
+        Dim frameCount As Long = 0
         Dim HeaderOffset As Long = 0
 
         Dim stream As System.IO.FileStream
         Dim reader As IO.BinaryReader
-        stream = Nothing '//It's good practice to always return a value 
         stream = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         reader = New IO.BinaryReader(stream)
-        Dim Buff(3) As Byte
 
         Try
             HeaderOffset = headerposition
@@ -146,10 +143,10 @@ loc00:
                 End If
                 HeaderOffset = stream.Position - 1 '//includes middle of frame...
                 'end loop to find end
-                stepper2 += 1
+                frameCount += 1
             End While
 
-            mTotalAudioSamples = stepper2
+            mTotalAudioSamples = frameCount
 
             stream.Close()
             reader.Close()
@@ -184,15 +181,13 @@ loc00:
 
         Dim stream As System.IO.FileStream
         Dim reader As IO.BinaryReader
-        stream = Nothing '//It's good practice to always return a value 
         stream = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
         reader = New IO.BinaryReader(stream)
-        Dim Buff(3) As Byte
 
         Try
             HeaderOffset = headerposition
             stream.Seek(HeaderOffset, IO.SeekOrigin.Begin)
-            Dim totalSpin As Integer = 1
+            Dim frameNumber As Integer = 1
             While stream.Position < stream.Length
                 Dim _frame(11) As Byte
                 _frame = reader.ReadBytes(12)
@@ -224,8 +219,8 @@ loc00:
                     Throw New Exception("cancelled")
                 End If
 
-                ValFramesScanned = totalSpin
-                totalSpin = totalSpin + 1
+                ValFramesScanned = frameNumber
+                frameNumber = frameNumber + 1
 
 
             End While

@@ -166,10 +166,8 @@ Public Class MKVDemuxer
 
             Dim stream As System.IO.FileStream
             Dim reader As IO.BinaryReader
-            stream = Nothing '//It's good practice to always return a value 
             stream = New IO.FileStream(input, IO.FileMode.Open, IO.FileAccess.Read)
             reader = New IO.BinaryReader(stream)
-            Dim Buff(3) As Byte
 
             mFirstFrame = True
 
